@@ -1,0 +1,12 @@
+/*
+ * ScaleXY names the horizontal and vertical axes for scaling.
+ */
+using System.Windows.Forms;
+
+namespace Zenvitor.AudioRecorder.Processors
+{
+    public enum ScaleXY
+    {
+        X,Y
+    }
+}
