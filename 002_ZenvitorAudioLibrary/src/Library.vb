@@ -37,7 +37,7 @@ Public Class Library
         doc.Load(file)
 
         Dim node As Xml.XmlNode = doc.SelectSingleNode("/files")
-        Dim name As String = node.Attributes("name").Value
+        Dim name As String = CommUtilities.Utils.XMLDecode(node.Attributes("name").Value)
         ' Counts every child node of the root, not only file elements.
         Dim count As Integer = node.ChildNodes.Count
 
@@ -151,7 +151,7 @@ Public Class Library
                 doc.AppendChild(root)
 
                 Dim attr As Xml.XmlAttribute = doc.CreateAttribute("name")
-                attr.Value = CommUtilities.Utils.XMLEncode(PlaylistName)
+                attr.Value = CommUtilities.Utils.XMLEncode(If(playlistfile = Config.RecordedPlaylistFile, Config.RecordedPlaylistName, PlaylistName))
 
                 root.Attributes.Append(attr)
             End If

@@ -255,6 +255,8 @@ Public Class CDRipper
 
         'Setup recording settings
 
+        ' A quality name offered by AudioQualitys becomes the number the cases below match.
+        If Array.IndexOf(AudioQualitys, OutputQuality) >= 0 Then OutputQuality = CStr(2 - Array.IndexOf(AudioQualitys, OutputQuality))
         'Setup encoding settings (if any)
         OutputFormat = OutputFormat.ToLower.Trim()
         ' The chosen format sets the file extension as well: the lower-cased, trimmed name is
@@ -582,7 +584,7 @@ Public Class CDRipper
 
             Dim cnt As Integer = Recorder.GetCdDriveCount
 
-            For i As Integer = 0 To cnt
+            For i As Integer = 0 To cnt - 1
                 Dim l As String = Recorder.GetCdDriveLetter(i).ToLower()
                 ' Indexes with no drive letter are skipped.
                 If String.IsNullOrEmpty(l) Then
@@ -596,7 +598,7 @@ Public Class CDRipper
                         ' A status event is raised only when the status actually changes, and only
                         ' for the first matching device.
                         If dev.Letter.ToLower.StartsWith(l) Then
-                            Dim b As Boolean = e.nStatus = enumCdStatus.ReadyToRocknRoll
+                            Dim b As Boolean = e.nStatus = AudioSoundRecorder.enumCdStatus.ReadyToRocknRoll
                             If dev.Status <> e.nStatus Then
                                 dev.Status = e.nStatus
                                 dev.IsReady = b

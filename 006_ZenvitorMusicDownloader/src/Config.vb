@@ -22,6 +22,11 @@ Public Class Config
             Return IO.Path.Combine(Config.UserAppLogDir, "Zenvitor.MusicDownloader.log")
         End Get
     End Property
+    ''' <summary>
+    ''' The video helper program (yt-dlp); a bare name is looked up on the PATH.
+    ''' </summary>
+    Public Shared Property VideoHelperFile As String = "yt-dlp"
+
     Public Shared ReadOnly Property DownloadRecordsFile As String
         Get
             Return IO.Path.Combine(Config.UserAppDataDir, "cache-download.xml")

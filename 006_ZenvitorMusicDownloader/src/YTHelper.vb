@@ -19,10 +19,10 @@ Class YTHelper
     Private Shared m_updateTempFile As String = ""
     Private Shared m_currentVersion As UInt32 = 0
 
-    Private Shared ReadOnly Property YouTubeDLFile As String
+    Friend Shared ReadOnly Property YouTubeDLFile As String
         Get
             Dim Result As String
-            Dim dllFile As String = Path.Combine(Application.StartupPath, "ZenvitorVideoHelper.dll")
+            Dim dllFile As String = Config.VideoHelperFile
             If File.Exists(commDirFile) Then
                 Result = commDirFile
             Else

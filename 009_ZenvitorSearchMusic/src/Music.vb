@@ -587,7 +587,7 @@ Public Class Music
         ''' This runs once, before the first use of this provider type.
         ''' </summary>
         Shared Sub New()
-            VideoHelper.CheckUpdate("SearchMusicLib")
+            MusicDownloader.YTHelper.Update()
         End Sub
 
         Public Function GetEntries(trackName As String, Optional artistName As String = "") As YouTubeMusicEntry()
@@ -599,7 +599,7 @@ Public Class Music
         Public Function GetEntries(track As TrackItem, TimeOut As Integer) As YouTubeMusicEntry()
             Try
                 'e.g: yt-dlp.exe ytsearch:"いえやす - 運泥加珊" --dump-json
-                Dim strOutput = Utils.GetProcessOutput(VideoHelper.HelperFile, String.Format("ytsearch:""{0} - {1}"" --dump-json", EscapeSearchTerm(track.ArtistName), EscapeSearchTerm(track.TrackName)), Nothing)
+                Dim strOutput = Utils.GetProcessOutput(MusicDownloader.YTHelper.YouTubeDLFile, String.Format("ytsearch:""{0} - {1}"" --dump-json", EscapeSearchTerm(track.ArtistName), EscapeSearchTerm(track.TrackName)), Nothing)
                 Return ParseSearchResultPage(track, strOutput)
             Catch ex As Exception
                 Logger.Log.e(ex)

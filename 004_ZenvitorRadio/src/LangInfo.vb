@@ -1,0 +1,6 @@
+''' <summary>
+''' A language from RadioLanguage.xml, as RadioSearch.GetLangList gives it.
+''' </summary>
+Public Class LangInfo
+    Inherits BaseInfo
+End Class
