@@ -184,15 +184,14 @@ Public Class Music
                     Catch ex As Exception
                         Logger.Log.e(ex)
                     End Try
-                    tracks = Nothing
 
                     '从lastFM取不到再从youtube取
                     '替换加载更多的时候如果lastFM没有得话再从youtube取，并把之前的都加进来
                     Try
                         ' This YouTube fallback fills tracks straight from the helper output and
                         ' starts no detail downloads. With results it reports a fixed 100 total at
-                        ' 20 per page and raises onCompleted itself. With no results it only
-                        ' reports zero totals.
+                        ' 20 per page and raises onCompleted itself. With no results it reports
+                        ' zero totals and completes with no more results.
                         If tracks Is Nothing Then
                             Logger.Log.w(String.Format("Could not find any results from last fm, now searching from youtube...", m_keyword))
                             Dim provider = New YoutubeVideoEntriesProvider2()
@@ -224,6 +223,7 @@ Public Class Music
                                 m_searchResult.TotalResults = 0
                                 m_searchResult.ItemsPerPage = 0
                                 RaiseEvent onFoundResult(m_searchResult)
+                                RaiseEvent onCompleted(False)
                             End If
                         End If
                     Catch ex As Exception
@@ -239,8 +239,8 @@ Public Class Music
                     Dim url As String = BuildUrl.LastFM("artist.gettoptracks", String.Format("artist={0}&page={1}", Uri.EscapeDataString(m_keyword), m_searchResult.CurrentPage), 10)
                     Dim xmlStream As Stream = Utils.GetStreamFromString(EasyHttp.Get(url).Html)
 
-                    ' Leaving here, or at the two exits below, raises no onCompleted for this
-                    ' search.
+                    ' Leaving here, or at the exit for a missing track list below, raises no
+                    ' onCompleted for this search.
                     If xmlStream Is Nothing Then Exit Sub
 
                     Dim xmlDoc As New XmlDocument
@@ -248,7 +248,10 @@ Public Class Music
                     xmlDoc.Load(xmlStream)
                     Dim topTracksNode = xmlDoc.SelectSingleNode("/lfm/toptracks")
 
-                    If topTracksNode Is Nothing Then Exit Sub
+                    If topTracksNode Is Nothing Then
+                        RaiseEvent onCompleted(False)
+                        Exit Sub
+                    End If
 
                     m_searchResult.TotalResults = Utils.GetXMLNodeAttributeValue(topTracksNode, "total", 0)
                     m_searchResult.ItemsPerPage = Utils.GetXMLNodeAttributeValue(topTracksNode, "perPage", CountPerPage)
@@ -262,6 +265,7 @@ Public Class Music
                     Dim tracksNode = topTracksNode.SelectNodes("track")
 
                     If tracksNode Is Nothing Then Exit Sub
+                    m_currentItemsCount = tracksNode.Count
 
                     Dim tracks() As TrackItem = Nothing
                     Dim i As Integer = 0

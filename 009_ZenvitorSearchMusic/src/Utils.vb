@@ -29,7 +29,7 @@ Friend Class Utils
                     For Each imgNode As XmlNode In imageNodes
                         ' An image element without a size attribute throws here, which makes
                         ' the result an empty string.
-                        If imgNode.Attributes.Item("size").Value = "medium" Then
+                        If imgNode.Attributes("size").Value = "medium" Then
                             Return imgNode.InnerText
                         End If
                     Next
