@@ -120,6 +120,7 @@ Public Class AudioIdentify
             Dim fpath = AudioHelper.GetWAVFile(File)
             Logger.Log.i(String.Format("Temp WAV file: {0}", fpath))
             If Not String.IsNullOrWhiteSpace(fpath) AndAlso IO.File.Exists(fpath) Then
+                Try
                 Using f As New IO.FileStream(fpath, IO.FileMode.Open)
                     Using reader As New IO.BinaryReader(f)
                         Dim data As Byte() = reader.ReadBytes(f.Length)
@@ -169,7 +170,14 @@ Public Class AudioIdentify
                             wc.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
                             wc.Encoding = Text.Encoding.UTF8
 
-                            Dim result = wc.UploadString(url, postParams)
+                            Dim result As String = ""
+                            Try
+                                result = wc.UploadString(url, postParams)
+                            Catch ex As Exception
+                                ' A failed request leaves the next key pair to be tried.
+                                Logger.Log.e(ex)
+                                Continue For
+                            End Try
                             If Not String.IsNullOrWhiteSpace(result) Then
                                 result = result.Trim()
                                 Dim json = JObject.Parse(result)
@@ -393,6 +401,7 @@ Public Class AudioIdentify
                         Next
                     End Using
                 End Using
+                Finally
 
                 ' The WAV is deleted only when the helper produced a separate file. If the input
                 ' path itself was returned, the input is kept.
@@ -404,6 +413,7 @@ Public Class AudioIdentify
                         Logger.Log.e(ex)
                     End Try
                 End If
+                End Try
             Else
                 Logger.Log.i("Temp WAV file doesn't exist: " & fpath)
             End If
