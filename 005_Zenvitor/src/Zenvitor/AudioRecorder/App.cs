@@ -18,6 +18,17 @@ namespace Zenvitor.AudioRecorder
         public static readonly bool IsVelreDexVersion = AppConfig.AppType.Contains("aceexcutor");
         public static readonly bool IsLorroTraVersion = AppConfig.AppType.Contains("lorrotra");
         public static readonly bool IsGGVersion = AppConfig.AppType.Contains("gegegoo");
+        public static readonly bool IsEaseUs = AppConfig.AppType.Contains("easeus");
+        public static readonly bool IsVideoPowerVersion = AppConfig.AppType.Contains("videopower");
+        public static readonly DownloadReport Report = new DownloadReport();
+
+        /// <summary>
+        /// The product as reports and feedback name it.
+        /// </summary>
+        public static string ReportName
+        {
+            get { return CommonName; }
+        }
 
 
         /// <summary>

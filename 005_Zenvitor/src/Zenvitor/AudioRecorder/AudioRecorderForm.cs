@@ -1,6 +1,9 @@
 using Zenvitor.AudioRecorder.BaseForms;
 using Zenvitor.AudioRecorder.Controls;
-using Zenvitor.Common;
+using Zenvitor.AudioRecorder.Forms;
+using Zenvitor.AudioRecorder.Processors;
+using Zenvitor.AudioRecorder.Resource;
+using Zenvitor.AudioRecorder.Utilities;
 using Zenvitor.CommUtilities;
 using Zenvitor.CommUtilities.IO;
 using Zenvitor.CommUtilities.Native.Passport.EventArgs;
@@ -170,7 +173,7 @@ namespace Zenvitor.AudioRecorder
             InitializeComponent();
             AdjustDpiSettings();
             LoadVisualStyles();
-            ScheduleTaskHelper.UiCaller = this;
+            ScheduleTaskProcessor.UiCaller = this;
             MainNotifyIcon = notifyIcon;
             this.tsmiFeedback.Visible = !App.IsVideoPowerVersion;
         }
@@ -206,13 +209,13 @@ namespace Zenvitor.AudioRecorder
                 });
             }
             //init language list
-            LangHelper.LoadUILangItems(this.tsmiLang);
+            LanguageProcessor.LoadUILangItems(this.tsmiLang);
 
             //write languages to ui controls
             OnLanguageChanged();
             // Texts are written once directly above before subscribing, so the first load does not
             // wait for a language change.
-            LangHelper.LanguageChanged += new LangHelper.LangChangedEventHanler(OnLanguageChanged);
+            LanguageProcessor.LanguageChanged += new LanguageProcessor.LangChangedEventHanler(OnLanguageChanged);
 
             AppConfig.PropertyChanged += (propertyName) =>
             {
@@ -359,7 +362,7 @@ namespace Zenvitor.AudioRecorder
                     UnBindRecEvents();
                     // Removing a new delegate instance still detaches the handler, because
                     // delegates compare equal by target and method.
-                    LangHelper.LanguageChanged -= new LangHelper.LangChangedEventHanler(OnLanguageChanged);
+                    LanguageProcessor.LanguageChanged -= new LanguageProcessor.LangChangedEventHanler(OnLanguageChanged);
                     this.notifyIcon.Visible = false;
                 }
             }
@@ -816,11 +819,11 @@ namespace Zenvitor.AudioRecorder
         {
             if (App.IsVideoPowerVersion)
             {
-                FileManager.OpenWebUrl(Urls.UserGuide);
+                FileManager.OpenUrl(Url.HowToUse);
             }
             else
             {
-                FileManager.OpenWebUrl(Urls.FAQ);
+                FileManager.OpenUrl(Url.Forum);
             }
         }
 
@@ -828,17 +831,17 @@ namespace Zenvitor.AudioRecorder
         {
             if (App.IsVideoPowerVersion)
             {
-                FileManager.OpenWebUrl(Urls.FAQ);
+                FileManager.OpenUrl(Url.Forum);
             }
             else
             {
-                FileManager.OpenWebUrl(Urls.Forum);
+                FileManager.OpenUrl(Url.Forum);
             }
         }
 
         private void tsmiSupport_Click(object sender, EventArgs e)
         {
-            FileManager.OpenWebUrl(Urls.Support);
+            FileManager.OpenUrl(Url.Support);
         }
         private void tsmiFeedback_Click(object sender, EventArgs e)
         {
@@ -975,12 +978,12 @@ namespace Zenvitor.AudioRecorder
         /// </summary>
         private void AdjustDpiSettings()
         {
-            notifyIconMenu.ImageScalingSize = DpiHelper.GetScaledSize(18, 18);
+            notifyIconMenu.ImageScalingSize = DpiProcessor.GetScaledSize(18, 18);
             foreach (ToolStripItem item in notifyIconMenu.Items)
             {
                 if (item is ToolStripMenuItem)
                 {
-                    item.Padding = DpiHelper.GetScaledPadding(0, 4, 0, 4);
+                    item.Padding = DpiProcessor.GetScaledPadding(0, 4, 0, 4);
                 }
             }
         }
@@ -1004,7 +1007,7 @@ namespace Zenvitor.AudioRecorder
             this.pnlContent.Location = pnlRight.ClientRectangle.Location;
             if (this.pnlPlayer.Visible)
             {
-                this.pnlPlayer.Size = new Size(this.pnlRight.ClientSize.Width, DpiHelper.GetScaledValue(64, ScaleXY.Y));
+                this.pnlPlayer.Size = new Size(this.pnlRight.ClientSize.Width, DpiProcessor.GetScaledValue(64, ScaleXY.Y));
                 this.pnlPlayer.Location = new Point(this.pnlRight.ClientRectangle.Left, this.pnlRight.ClientRectangle.Bottom - this.pnlPlayer.Height);
                 this.pnlContent.Size = new Size(
                     this.pnlRight.ClientSize.Width,
@@ -1027,12 +1030,12 @@ namespace Zenvitor.AudioRecorder
             if (AppConfig.TextToAudioShowIndex == 0)
             {
                 niAudioText.SetImages(ResMgr.Table.LeftAudioToTextNormal, ResMgr.Table.LeftAudioToTextHover);
-                niAudioText.CustomText = LangEx.Get("AudioToText");
+                niAudioText.CustomText = Lang.Get("AudioToText");
             }
             else
             {
                 niAudioText.SetImages(ResMgr.Table.LeftTextToAudioNormal, ResMgr.Table.LeftTextToAudioHover);
-                niAudioText.CustomText = LangEx.Get("TextToAudio");
+                niAudioText.CustomText = Lang.Get("TextToAudio");
             }
         }
         #endregion
@@ -1062,7 +1065,7 @@ namespace Zenvitor.AudioRecorder
             this.niRadio.SetImages(ResMgr.Table.LeftRadioNormal, ResMgr.Table.LeftRadioHover);
 
             this.toolMenuStrip.Renderer = this.mainMenuStrip.Renderer = new ContentMenuRender();
-            this.toolMenuStrip.ImageScalingSize = this.mainMenuStrip.ImageScalingSize = DpiHelper.GetScaledSize(18, 18);
+            this.toolMenuStrip.ImageScalingSize = this.mainMenuStrip.ImageScalingSize = DpiProcessor.GetScaledSize(18, 18);
             this.tsmiConverter.SetImages(ResMgr.Table.AudioConvertorNormal, ResMgr.Table.AudioConvertorHover);
             this.tsmiEditor.SetImages(ResMgr.Table.AudioEditorNormal, ResMgr.Table.AudioEditorHover);
             this.tsmiItunes.SetImages(ResMgr.Table.ToiTunesNormal, ResMgr.Table.ToiTunesHover);
@@ -1080,7 +1083,7 @@ namespace Zenvitor.AudioRecorder
             // niAudioText's images come from UpdateAudioTextTab rather than here, because they
             // depend on configuration.
             UpdateAudioTextTab();
-            this.btnBuy.ImageSize = DpiHelper.GetScaledSize(16, 16);
+            this.btnBuy.ImageSize = DpiProcessor.GetScaledSize(16, 16);
             this.btnBuy.SetImages(ResMgr.Table.PurchaseNormal, ResMgr.Table.PurchaseHover, ResMgr.Table.PurchaseDown);
         }
 
@@ -1095,7 +1098,7 @@ namespace Zenvitor.AudioRecorder
         {
             this.btnBuy.Visible = !Account.IsActived && !App.IsEaseUs &&
                 AppConfig.PurchaseType != "3";
-            this.btnBuy.TextStr = (Account.IsLogged && !Account.IsActived) ? LangEx.Get("Renew") : LangEx.Get("OrderNow");
+            this.btnBuy.TextStr = (Account.IsLogged && !Account.IsActived) ? Lang.Get("Renew") : Lang.Get("OrderNow");
             var rect = GetAccountButtonRect();
             this.btnBuy.UpdateWidth();
             this.btnBuy.Location = new Point(rect.Left - this.btnBuy.Width, rect.Top + (rect.Height - this.btnBuy.Height) / 2);
@@ -1109,36 +1112,36 @@ namespace Zenvitor.AudioRecorder
         {
             this.Text = App.Name;
             this.notifyIcon.Text = App.Name;
-            this.niRecord.CustomText = LangEx.Get("Record");
-            this.niLibrary.CustomText = LangEx.Get("Library");
-            this.niSearch.CustomText = LangEx.Get("SearchTitle");
-            this.niDownload.CustomText = LangEx.Get("Download");
-            this.niRadio.CustomText = LangEx.Get("Radio");
-            this.nimiShowMain.Text = LangEx.Get("ShowMainWindow");
-            this.nimiOptions.Text = LangEx.Get("Settings");
-            this.nimiAbout.Text = LangEx.Get("About");
-            this.nimiExit.Text = LangEx.Get("Exit");
-            this.tsmiConverter.Text = LangEx.Get("AudioConverter") + "...";
-            this.tsmiEditor.Text = LangEx.Get("EditorTitle") + "...";
-            this.tsmiItunes.Text = LangEx.Get("iTunesTitle") + "...";
-            this.tsmiVideoToMP3.Text = LangEx.Get("video2mp3Title") + "...";
-            this.tsmiID3Identifier.Text = LangEx.Get("ID3TagsTagsIdentify") + "...";
-            this.tsmiID3Editor.Text = LangEx.Get("ID3") + "...";
-            this.tsmiCDBurner.Text = LangEx.Get("CDBurner") + "...";
-            this.tsmiCDRipper.Text = LangEx.Get("CDRipper") + "...";
-            this.tsmiTask.Text = LangEx.Get("ScheduleTaskTitle") + "...";
-            this.tsmiOptions.Text = LangEx.Get("Settings") + "...";
-            this.tsmiSupport.Text = LangEx.Get("Support");
-            this.tsmiRegister.Text = LangEx.Get("Register");
-            this.tsmiCheckUpdate.Text = LangEx.Get("CheckforUpdates");
-            this.tsmiAbout.Text = LangEx.Get("About");
-            this.tsmiHelp.Text = LangEx.Get("Help");
-            this.tsmiFeedback.Text = LangEx.Get("Feedback");
-            this.tsmiFAQ.Text = LangEx.Get("UserGuide");
-            this.tsmiLang.Text = LangEx.Get("Language");
+            this.niRecord.CustomText = Lang.Get("Record");
+            this.niLibrary.CustomText = Lang.Get("Library");
+            this.niSearch.CustomText = Lang.Get("SearchTitle");
+            this.niDownload.CustomText = Lang.Get("Download");
+            this.niRadio.CustomText = Lang.Get("Radio");
+            this.nimiShowMain.Text = Lang.Get("ShowMainWindow");
+            this.nimiOptions.Text = Lang.Get("Settings");
+            this.nimiAbout.Text = Lang.Get("About");
+            this.nimiExit.Text = Lang.Get("Exit");
+            this.tsmiConverter.Text = Lang.Get("AudioConverter") + "...";
+            this.tsmiEditor.Text = Lang.Get("EditorTitle") + "...";
+            this.tsmiItunes.Text = Lang.Get("iTunesTitle") + "...";
+            this.tsmiVideoToMP3.Text = Lang.Get("video2mp3Title") + "...";
+            this.tsmiID3Identifier.Text = Lang.Get("ID3TagsTagsIdentify") + "...";
+            this.tsmiID3Editor.Text = Lang.Get("ID3") + "...";
+            this.tsmiCDBurner.Text = Lang.Get("CDBurner") + "...";
+            this.tsmiCDRipper.Text = Lang.Get("CDRipper") + "...";
+            this.tsmiTask.Text = Lang.Get("ScheduleTaskTitle") + "...";
+            this.tsmiOptions.Text = Lang.Get("Settings") + "...";
+            this.tsmiSupport.Text = Lang.Get("Support");
+            this.tsmiRegister.Text = Lang.Get("Register");
+            this.tsmiCheckUpdate.Text = Lang.Get("CheckforUpdates");
+            this.tsmiAbout.Text = Lang.Get("About");
+            this.tsmiHelp.Text = Lang.Get("Help");
+            this.tsmiFeedback.Text = Lang.Get("Feedback");
+            this.tsmiFAQ.Text = Lang.Get("UserGuide");
+            this.tsmiLang.Text = Lang.Get("Language");
             if (!App.IsVideoPowerVersion)
             {
-                this.tsmiForum.Text = LangEx.Get("Forum");
+                this.tsmiForum.Text = Lang.Get("Forum");
             }
             else
             {

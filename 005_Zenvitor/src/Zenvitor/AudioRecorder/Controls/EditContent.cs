@@ -2,7 +2,10 @@ namespace Zenvitor.AudioRecorder.Controls
 {
     using Zenvitor.AudioEditor;
     using Zenvitor.AudioRecorder;
-    using Zenvitor.AudioRecorder.not_editable;
+    using Zenvitor.AudioRecorder.Data;
+    using Zenvitor.AudioRecorder.Forms;
+    using Zenvitor.AudioRecorder.Processors;
+    using Zenvitor.AudioRecorder.Resource;
     using Zenvitor.CommUtilities;
     using Zenvitor.RecordAudio;
     using System;
@@ -339,7 +342,7 @@ namespace Zenvitor.AudioRecorder.Controls
         private void lnkFileExported_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
             // Both arguments are null when no file object exists.
-            FileDirectoryHelper.OpenDirectory(this.FileObj?.Directory, this.FileObj?.FullPath);
+            FileDirectoryProcessor.OpenDirectory(this.FileObj?.Directory, this.FileObj?.FullPath);
         }
 
         private void lnkFileExported_MouseEnter(object sender, EventArgs e)
@@ -689,7 +692,7 @@ namespace Zenvitor.AudioRecorder.Controls
         /// </summary>
         private void SetTitle()
         {
-            this.lblTitle.Text = string.Format("{0} {1}", LangEx.Get("Editing"), this.FileObj?.FileName ?? "");
+            this.lblTitle.Text = string.Format("{0} {1}", Lang.Get("Editing"), this.FileObj?.FileName ?? "");
             toolTip.SetToolTip(this.lblTitle, this.FileObj?.FullPath ?? "");
         }
 
@@ -912,7 +915,7 @@ namespace Zenvitor.AudioRecorder.Controls
         {
             // Export stops here when WarnTrial returns false, before any dialog or file name is
             // produced.
-            if (!RegisterMgr.WarnTrial(this.FindForm(), true, 0, false))
+            if (!TrialReminderForm.WarnTrial(this.FindForm(), true, 0, false))
             {
                 return;
             }
@@ -966,7 +969,7 @@ namespace Zenvitor.AudioRecorder.Controls
             {
                 // The extension is the configured format in lower case, for example "MP3" gives
                 // ".mp3". The combined path is then passed through GetNoDuplicateName.
-                var filetitle = FileDirectoryHelper.GetFileTitle(orignalFile);
+                var filetitle = FileDirectoryProcessor.GetFileTitle(orignalFile);
                 var exportext = AppConfig.EditorOutputFormat.ToLower();
                 return Zenvitor.CommUtilities.Utils.GetNoDuplicateName(System.IO.Path.Combine(AppConfig.EditorOutputDir, $"{filetitle}.{exportext}"));
             }
@@ -990,23 +993,23 @@ namespace Zenvitor.AudioRecorder.Controls
                 case enumEditorState.Unknown:
                     return "";
                 case enumEditorState.Prepareing:
-                    return LangEx.Get("Preparing");
+                    return Lang.Get("Preparing");
                 case enumEditorState.Idle:
-                    return LangEx.Get("RecordStatusIdle");
+                    return Lang.Get("RecordStatusIdle");
                 case enumEditorState.Loading:
-                    return LangEx.Get("Loading");
+                    return Lang.Get("Loading");
                 case enumEditorState.Decoding:
-                    return LangEx.Get("EditorAnalyzingWaveform");
+                    return Lang.Get("EditorAnalyzingWaveform");
                 case enumEditorState.Loaded:
-                    return LangEx.Get("RecordStatusIdle");
+                    return Lang.Get("RecordStatusIdle");
                 case enumEditorState.Editing:
-                    return LangEx.Get("Editing");
+                    return Lang.Get("Editing");
                 case enumEditorState.Editted:
-                    return LangEx.Get("RecordStatusIdle");
+                    return Lang.Get("RecordStatusIdle");
                 case enumEditorState.Exporting:
-                    return LangEx.Get("Exporting") + "...";
+                    return Lang.Get("Exporting") + "...";
                 case enumEditorState.Exported:
-                    return LangEx.Get("RecordStatusIdle");
+                    return Lang.Get("RecordStatusIdle");
                 case enumEditorState.Failed:
                     return e.ErrorMessage;
                 default:
@@ -1117,7 +1120,7 @@ namespace Zenvitor.AudioRecorder.Controls
                 toolTip.SetToolTip(this.lnkFileExported, this.FileObj.FullPath);
 
                 this.SuspendLayout();
-                var sx = DpiHelper.GetScaledValue(8, ScaleXY.X);
+                var sx = DpiProcessor.GetScaledValue(8, ScaleXY.X);
                 // Right-aligns the link 8 scaled pixels from pnlBottom's right edge and puts the
                 // icon directly left of it. For example, with width 888, a scale of 1 and an 84 px
                 // link, the link's Left is 796 and the 16 px icon's Left is 780.
@@ -1180,7 +1183,7 @@ namespace Zenvitor.AudioRecorder.Controls
             this.pnlTop.BackColor = ResMgr.Table.ContentHighlightColor;
             // The editor is created at field initialisation, so its margins can be set here in the
             // constructor before Init runs.
-            this.editor.ScrollbarBottomMargin = this.editor.ScrollbarTopMargin = DpiHelper.GetScaledValue(16, ScaleXY.Y);
+            this.editor.ScrollbarBottomMargin = this.editor.ScrollbarTopMargin = DpiProcessor.GetScaledValue(16, ScaleXY.Y);
 
             this.lnkFileExported.VisitedLinkColor = this.lnkFileExported.LinkColor = ResMgr.Table.LinkNormalColor;
             this.lnkFileExported.ActiveLinkColor = ResMgr.Table.LinkHoverColor;
@@ -1236,26 +1239,26 @@ namespace Zenvitor.AudioRecorder.Controls
             this.SuspendLayout();
 
             // left-bottom section
-            this.lblFileDuration.Size = this.lblRange.Size = this.lblVisibleRange.Size = this.lblSelections.Size = DpiHelper.GetScaledSize(92, 24);
+            this.lblFileDuration.Size = this.lblRange.Size = this.lblVisibleRange.Size = this.lblSelections.Size = DpiProcessor.GetScaledSize(92, 24);
 
             this.lblTotalDuration.Size = this.lblBegin.Size = this.lblEnd.Size =
                 this.lblDuration.Size = this.lblSelectionBegin.Size = this.lblSelectionEnd.Size =
                 this.lblSelectionDuration.Size = this.lblRangeBegin.Size = this.lblRangeEnd.Size =
                 this.lblRangeDuration.Size = this.lblExportAllDuration.Size = this.lblExportSelDuration.Size =
-                DpiHelper.GetScaledSize(108, 22);
+                DpiProcessor.GetScaledSize(108, 22);
 
             // top section
-            var sx = DpiHelper.GetScaledValue(4, ScaleXY.X);
+            var sx = DpiProcessor.GetScaledValue(4, ScaleXY.X);
             // Places the top buttons from right to left, starting 16 scaled pixels from the right
             // edge with 4 scaled pixels between them, so Zoom ends up rightmost. For example, at
             // 96 DPI with an 888 px panel and 89 px buttons, Zoom's Left is 783 and Tools' Left is
             // 690.
-            var sumWi = this.pnlTop.ClientRectangle.Width - DpiHelper.GetScaledValue(16, ScaleXY.X);
+            var sumWi = this.pnlTop.ClientRectangle.Width - DpiProcessor.GetScaledValue(16, ScaleXY.X);
 
             var buttons = new RoundButton[] { this.btnZoom, this.btnTools, this.btnEdit, this.btnLoadFile };
             foreach (var button in buttons)
             {
-                button.HPadding = DpiHelper.GetScaledValue(12, ScaleXY.X);
+                button.HPadding = DpiProcessor.GetScaledValue(12, ScaleXY.X);
                 // The width depends on the current text and padding, so this must run before Left
                 // is computed.
                 button.UpdateWidth();
@@ -1264,11 +1267,11 @@ namespace Zenvitor.AudioRecorder.Controls
             }
 
             // bottom section
-            this.lblPlayerPosition.Size = DpiHelper.GetScaledSize(92, 24);
-            this.lnkFileExported.MaximumSize = DpiHelper.GetScaledSize(400, 24);
+            this.lblPlayerPosition.Size = DpiProcessor.GetScaledSize(92, 24);
+            this.lnkFileExported.MaximumSize = DpiProcessor.GetScaledSize(400, 24);
             // The gap grows with the control width. For example, at 96 DPI it is 16 px at Width
             // 880 and 32 px at Width 1760.
-            sx = (int)(DpiHelper.GetScaledValue(16, ScaleXY.X) * (float)this.Width / 880);
+            sx = (int)(DpiProcessor.GetScaledValue(16, ScaleXY.X) * (float)this.Width / 880);
             // Full playback is centred. Selection playback sits to its left, and stop and export
             // sit to its right, each one gap apart.
             this.btnPlayAll.Left = (this.Width - this.btnPlayAll.Width) / 2;
@@ -1293,50 +1296,50 @@ namespace Zenvitor.AudioRecorder.Controls
         /// </summary>
         private void OnLanguageChanged()
         {
-            this.Text = LangEx.Get("EditorTitle");
-            this.btnLoadFile.CustomText = LangEx.Get("EditorLoadAudioFile");
-            this.btnEdit.CustomText = LangEx.Get("Edit");
-            this.btnTools.CustomText = LangEx.Get("Tools");
-            this.btnZoom.CustomText = LangEx.Get("EditormenuZoom");
-            this.lblPosition.Text = LangEx.Get("EditorPostions");
-            this.lblFileDuration.Text = LangEx.Get("EditorSoundDuration");
-            this.lblBegin.Text = LangEx.Get("EditorBegin");
-            this.lblEnd.Text = LangEx.Get("EditorEnd");
-            this.lblDuration.Text = LangEx.Get("EditorSoundDuration");
-            this.lblSelections.Text = LangEx.Get("EditorSelection");
-            this.lblVisibleRange.Text = LangEx.Get("EditorVisibleRange");
-            this.lblExport.Text = LangEx.Get("ExportTitle");
-            this.lblRange.Text = LangEx.Get("ExportRange");
-            this.rbtnExportFull.Text = LangEx.Get("ExportFull");
-            this.rbtnExportSelection.Text = LangEx.Get("ExportSelection");
-            this.chkExportDetail.Text = LangEx.Get("ShowDetails");
-            this.btnPlayAll.TooltipText = LangEx.Get("EditorPlayAll");
-            this.btnPlaySelection.TooltipText = LangEx.Get("EditorPlaySelection");
-            this.btnStop.TooltipText = LangEx.Get("Stop");
+            this.Text = Lang.Get("EditorTitle");
+            this.btnLoadFile.CustomText = Lang.Get("EditorLoadAudioFile");
+            this.btnEdit.CustomText = Lang.Get("Edit");
+            this.btnTools.CustomText = Lang.Get("Tools");
+            this.btnZoom.CustomText = Lang.Get("EditormenuZoom");
+            this.lblPosition.Text = Lang.Get("EditorPostions");
+            this.lblFileDuration.Text = Lang.Get("EditorSoundDuration");
+            this.lblBegin.Text = Lang.Get("EditorBegin");
+            this.lblEnd.Text = Lang.Get("EditorEnd");
+            this.lblDuration.Text = Lang.Get("EditorSoundDuration");
+            this.lblSelections.Text = Lang.Get("EditorSelection");
+            this.lblVisibleRange.Text = Lang.Get("EditorVisibleRange");
+            this.lblExport.Text = Lang.Get("ExportTitle");
+            this.lblRange.Text = Lang.Get("ExportRange");
+            this.rbtnExportFull.Text = Lang.Get("ExportFull");
+            this.rbtnExportSelection.Text = Lang.Get("ExportSelection");
+            this.chkExportDetail.Text = Lang.Get("ShowDetails");
+            this.btnPlayAll.TooltipText = Lang.Get("EditorPlayAll");
+            this.btnPlaySelection.TooltipText = Lang.Get("EditorPlaySelection");
+            this.btnStop.TooltipText = Lang.Get("Stop");
             // The "[#FileName#]" placeholder is replaced with "...", since no file name is known
             // when the tooltip is set.
-            this.btnExport.TooltipText = LangEx.Get("EditorSoundExportedTo").Replace("[#FileName#]", "...");
+            this.btnExport.TooltipText = Lang.Get("EditorSoundExportedTo").Replace("[#FileName#]", "...");
 
-            this.tsmiCut.Text = LangEx.Get("Cut");
-            this.tsmiCopy.Text = LangEx.Get("Copy");
-            this.tsmiPasteAppend.Text = LangEx.Get("EditormenuAppend");
-            this.tsmiPasteInsert.Text = LangEx.Get("EditormenuInsert");
-            this.tsmiPasteMix.Text = LangEx.Get("EditormenuMix");
-            this.tsmiDeleteSel.Text = LangEx.Get("EditormenuDelete");
-            this.tsmiReduceToSel.Text = LangEx.Get("EditormenuReduce");
-            this.tsmiSelectAll.Text = LangEx.Get("SelectAll");
-            this.tsmiInvertSel.Text = LangEx.Get("EditormenuInvertSelection");
+            this.tsmiCut.Text = Lang.Get("Cut");
+            this.tsmiCopy.Text = Lang.Get("Copy");
+            this.tsmiPasteAppend.Text = Lang.Get("EditormenuAppend");
+            this.tsmiPasteInsert.Text = Lang.Get("EditormenuInsert");
+            this.tsmiPasteMix.Text = Lang.Get("EditormenuMix");
+            this.tsmiDeleteSel.Text = Lang.Get("EditormenuDelete");
+            this.tsmiReduceToSel.Text = Lang.Get("EditormenuReduce");
+            this.tsmiSelectAll.Text = Lang.Get("SelectAll");
+            this.tsmiInvertSel.Text = Lang.Get("EditormenuInvertSelection");
 
-            this.tsmiInsertSilence.Text = LangEx.Get("EditormenuInsertSilence");
-            this.tsmiAppendSoundFile.Text = LangEx.Get("EditormenuAppendSound");
-            this.tsmiInsertSoundFile.Text = LangEx.Get("EditormenuInsertSound");
-            this.tsmiMixSoundFile.Text = LangEx.Get("EditormenuMixSound");
-            this.tsmiOverwriteSoundFile.Text = LangEx.Get("EditormenuOverwrite");
+            this.tsmiInsertSilence.Text = Lang.Get("EditormenuInsertSilence");
+            this.tsmiAppendSoundFile.Text = Lang.Get("EditormenuAppendSound");
+            this.tsmiInsertSoundFile.Text = Lang.Get("EditormenuInsertSound");
+            this.tsmiMixSoundFile.Text = Lang.Get("EditormenuMixSound");
+            this.tsmiOverwriteSoundFile.Text = Lang.Get("EditormenuOverwrite");
 
-            this.tsmiZoomToSel.Text = LangEx.Get("EditormenuZoomToSelection");
-            this.tsmiZoomToFull.Text = LangEx.Get("EditormenuZoomToFull");
-            this.tsmiZoomIn.Text = LangEx.Get("EditormenuZoomIn");
-            this.tsmiZoomOut.Text = LangEx.Get("EditormenuZoomOut");
+            this.tsmiZoomToSel.Text = Lang.Get("EditormenuZoomToSelection");
+            this.tsmiZoomToFull.Text = Lang.Get("EditormenuZoomToFull");
+            this.tsmiZoomIn.Text = Lang.Get("EditormenuZoomIn");
+            this.tsmiZoomOut.Text = Lang.Get("EditormenuZoomOut");
 
             UpdateLayout();
         }

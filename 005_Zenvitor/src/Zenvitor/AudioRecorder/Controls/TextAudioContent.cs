@@ -7,6 +7,11 @@ using System.Threading.Tasks;
 using System.Windows.Forms;
 using Zenvitor.AudioConverter;
 using Zenvitor.AudioRecorder.AudioText;
+using Zenvitor.AudioRecorder.Forms;
+using Zenvitor.AudioRecorder.Processors;
+using Zenvitor.AudioRecorder.Resource;
+using Zenvitor.AudioRecorder.Utilities;
+using Zenvitor.CommUtilities;
 using Zenvitor.CommUtilities.Native.Passport;
 using Zenvitor.ScreenCaptureImage;
 
@@ -31,7 +36,7 @@ namespace Zenvitor.AudioRecorder.Controls
         {
             base.OnLoad(e);
             OnLanguageChanged();
-            LangHelper.LanguageChanged += OnLanguageChanged;
+            LanguageProcessor.LanguageChanged += OnLanguageChanged;
 
             AppConfig.PropertyChanged += propertyName =>
             {
@@ -50,7 +55,7 @@ namespace Zenvitor.AudioRecorder.Controls
             string text = txtTextToAudio.Text;
             if (string.IsNullOrEmpty(text))
             {
-                MessageBoxForm.Show(FindForm(), LangEx.Get("PleaseInputText"), LangEx.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBoxForm.Show(FindForm(), Lang.Get("PleaseInputText"), Lang.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
                 return;
             }
             ITextToAudioConverter converter = null;
@@ -62,7 +67,7 @@ namespace Zenvitor.AudioRecorder.Controls
                 converter = new TextToAudioLocalConverter(text)
                 {
                     OutputDir = AppConfig.TextToAudioOutputDir,
-                    OutputFileName = FileNameHelper.GenerateFileName(FileNameRule.Datetime)
+                    OutputFileName = FileNameProcessor.GenerateFileName(FileNameRule.Datetime)
                 };
                 log.Info("Use local convert.");
             }
@@ -84,7 +89,7 @@ namespace Zenvitor.AudioRecorder.Controls
                 converter = new TextToAudioCloudConverter(text)
                 {
                     OutputDir = AppConfig.TextToAudioOutputDir,
-                    OutputFileName = FileNameHelper.GenerateFileName(FileNameRule.Datetime)
+                    OutputFileName = FileNameProcessor.GenerateFileName(FileNameRule.Datetime)
                 };
                 log.Info("Use cloud convert.");
             }
@@ -115,13 +120,13 @@ namespace Zenvitor.AudioRecorder.Controls
                     // box is then cleared, which also disables Play and Open folder.
                     if (outputFile == null)
                     {
-                        MessageBoxForm.Show(FindForm(), LangEx.Get("ConvertFailed"), LangEx.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        MessageBoxForm.Show(FindForm(), Lang.Get("ConvertFailed"), Lang.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
                         txtAudioCreated.Text = "";
                     }
                     else
                     {
                         txtAudioCreated.Text = outputFile;
-                        FileDirectoryHelper.OpenDirectoryForFile(outputFile);
+                        FileDirectoryProcessor.OpenDirectoryForFile(outputFile);
                     }
                     // update remain times when finished.
                     Task.Factory.StartNew(() =>
@@ -159,10 +164,10 @@ namespace Zenvitor.AudioRecorder.Controls
             }
             // {0} is whole minutes and {1} is the leftover seconds. For example, 125 seconds shows
             // as 2 and 5. A balance of zero or less shows 0 minutes.
-            var tipStr = LangEx.Get("convert_times_tip_2").Replace("{0}", (accountSeconds > 0 ? Math.Floor(accountSeconds / 60d) : 0).ToString()).Replace("{1}", (accountSeconds % 60).ToString());
+            var tipStr = Lang.Get("convert_times_tip_2").Replace("{0}", (accountSeconds > 0 ? Math.Floor(accountSeconds / 60d) : 0).ToString()).Replace("{1}", (accountSeconds % 60).ToString());
             if (accountSeconds <= 0)
             {
-                if (MessageBox2Form.Show(FindForm(), tipStr, LangEx.Get("popupTips"), ButtonsForConvert.BuyAndCancel) == DialogResult.Yes)
+                if (MessageBox2Form.Show(FindForm(), tipStr, Lang.Get("popupTips"), ButtonsForConvert.BuyAndCancel) == DialogResult.Yes)
                 {
                     Account.DisplayPurchase("VipForTextAudioConvert");
                     return 0;
@@ -173,7 +178,7 @@ namespace Zenvitor.AudioRecorder.Controls
             {
                 // With a positive balance there are three outcomes. Yes opens the purchase and
                 // returns 0, Cancel returns 0, and any other result lets the conversion go ahead.
-                var result2 = MessageBox2Form.Show(FindForm(), tipStr, LangEx.Get("popupTips"), ButtonsForConvert.BuyAndSure);
+                var result2 = MessageBox2Form.Show(FindForm(), tipStr, Lang.Get("popupTips"), ButtonsForConvert.BuyAndSure);
                 if (result2 == DialogResult.Yes)
                 {
                     Account.DisplayPurchase("VipForTextAudioConvert");
@@ -226,21 +231,21 @@ namespace Zenvitor.AudioRecorder.Controls
             string path = txtAudioCreated.Text;
             if (string.IsNullOrEmpty(path))
             {
-                FileDirectoryHelper.OpenDirectory(AppConfig.TextToAudioOutputDir, "");
+                FileDirectoryProcessor.OpenDirectory(AppConfig.TextToAudioOutputDir, "");
                 return;
             }
             if (File.Exists(path))
             {
-                FileDirectoryHelper.OpenDirectory("", path);
+                FileDirectoryProcessor.OpenDirectory("", path);
             }
             else
             {
-                FileDirectoryHelper.OpenDirectory(path, "");
+                FileDirectoryProcessor.OpenDirectory(path, "");
             }
         }
         private void btnTextToAudioPlay_Click(object sender, EventArgs e)
         {
-            FileManager.OpenLocalUrl(txtAudioCreated.Text);
+            FileManager.OpenUrl(txtAudioCreated.Text);
         }
         private void txtTextToAudio_TextChanged(object sender, EventArgs e)
         {
@@ -261,7 +266,7 @@ namespace Zenvitor.AudioRecorder.Controls
             {
                 txtTextToAudio.Text = txtTextToAudio.Text.Substring(0, unit);
             }
-            lblInputTextLimit.Text = string.Format(LangEx.Get("TextToAudioInputLimit"), unit - txtTextToAudio.Text.Length);
+            lblInputTextLimit.Text = string.Format(Lang.Get("TextToAudioInputLimit"), unit - txtTextToAudio.Text.Length);
         }
 
         private void txtAudioCreated_TextChanged(object sender, EventArgs e)
@@ -276,7 +281,7 @@ namespace Zenvitor.AudioRecorder.Controls
         {
             using (FolderBrowserDialog folderBrowserDialog = new FolderBrowserDialog())
             {
-                folderBrowserDialog.Description = LangEx.Get("SelectFolder");
+                folderBrowserDialog.Description = Lang.Get("SelectFolder");
                 folderBrowserDialog.ShowNewFolderButton = true;
                 folderBrowserDialog.RootFolder = Environment.SpecialFolder.Desktop;
                 if (Directory.Exists(AppConfig.TextToAudioOutputDir))
@@ -299,16 +304,16 @@ namespace Zenvitor.AudioRecorder.Controls
             string path = txtAudioCreated.Text;
             if (string.IsNullOrEmpty(path))
             {
-                FileDirectoryHelper.OpenDirectory(AppConfig.TextToAudioOutputDir, "");
+                FileDirectoryProcessor.OpenDirectory(AppConfig.TextToAudioOutputDir, "");
                 return;
             }
             if (File.Exists(path))
             {
-                FileDirectoryHelper.OpenDirectory("", path);
+                FileDirectoryProcessor.OpenDirectory("", path);
             }
             else
             {
-                FileDirectoryHelper.OpenDirectory(path, "");
+                FileDirectoryProcessor.OpenDirectory(path, "");
             }
         }
 
@@ -318,18 +323,18 @@ namespace Zenvitor.AudioRecorder.Controls
             // The border sits one scaled offset outside the text box. The bottom edge extends
             // three offsets past the limit label. At 100% scale that is 4 pixels out and 12 below
             // the label.
-            int shiftOffsetX = DpiHelper.GetScaledValue(4, ScaleXY.X);
+            int shiftOffsetX = DpiProcessor.GetScaledValue(4, ScaleXY.X);
             int startX = txtTextToAudio.Left - shiftOffsetX;
             int startY = txtTextToAudio.Top - shiftOffsetX;
             int endX = txtTextToAudio.Right + shiftOffsetX;
             int endY = lblInputTextLimit.Bottom + 3 * shiftOffsetX;
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
-            e.Graphics.DrawPath(borderPen, RoundedRectangle.Create(startX, startY, endX - startX, endY - startY, DpiHelper.GetScaledValue(4, ScaleXY.X)));
+            e.Graphics.DrawPath(borderPen, RoundedRectangle.Create(startX, startY, endX - startX, endY - startY, DpiProcessor.GetScaledValue(4, ScaleXY.X)));
         }
 
         private void gpbOutputAudio_Paint(object sender, PaintEventArgs e)
         {
-            int shiftOffsetX = DpiHelper.GetScaledValue(4, ScaleXY.X);
+            int shiftOffsetX = DpiProcessor.GetScaledValue(4, ScaleXY.X);
             int startX = txtAudioCreated.Left - shiftOffsetX;
             int startY = txtAudioCreated.Top - 2 * shiftOffsetX;
             // Extends three offsets past the round open-folder button so the button sits inside
@@ -337,32 +342,32 @@ namespace Zenvitor.AudioRecorder.Controls
             int endX = btnOpenFolder.Right + shiftOffsetX + 2 * shiftOffsetX;
             int endY = txtAudioCreated.Bottom + 2 * shiftOffsetX;
             e.Graphics.SmoothingMode = SmoothingMode.AntiAlias;
-            e.Graphics.DrawPath(borderPen, RoundedRectangle.Create(startX, startY, endX - startX, endY - startY, DpiHelper.GetScaledValue(4, ScaleXY.X)));
+            e.Graphics.DrawPath(borderPen, RoundedRectangle.Create(startX, startY, endX - startX, endY - startY, DpiProcessor.GetScaledValue(4, ScaleXY.X)));
         }
         private void gpbInputText_SizeChanged(object sender, EventArgs e)
         {
             //some bad code here, if you want layout beautiful, change the layout to code.
-            txtTextToAudio.Height = gpbInputText.ClientSize.Height - DpiHelper.GetScaledValue(40, ScaleXY.X) - txtTextToAudio.Top;
+            txtTextToAudio.Height = gpbInputText.ClientSize.Height - DpiProcessor.GetScaledValue(40, ScaleXY.X) - txtTextToAudio.Top;
 
             lblInputTextLimit.Top = txtTextToAudio.Bottom;
-            lblInputTextLimit.Left = gpbInputText.Width - DpiHelper.GetScaledValue(24, ScaleXY.X) - lblInputTextLimit.Width;
+            lblInputTextLimit.Left = gpbInputText.Width - DpiProcessor.GetScaledValue(24, ScaleXY.X) - lblInputTextLimit.Width;
 
             // Centres the label vertically on the button. For example, a 30-pixel button and a
             // 20-pixel label give a 5-pixel offset.
             lblInputTitle.Top = btnTextToAudioClear.Top + (btnTextToAudioClear.Height - lblInputTitle.Height) / 2;
             lblInputTextToAudio.Top = btnTextToAudioClear.Top + (btnTextToAudioClear.Height - lblInputTextToAudio.Height) / 2;
-            lblInputTextToAudio.Left = lblInputTitle.Right + DpiHelper.GetScaledValue(4, ScaleXY.X);
+            lblInputTextToAudio.Left = lblInputTitle.Right + DpiProcessor.GetScaledValue(4, ScaleXY.X);
         }
 
         private void gpbOutputAudio_SizeChanged(object sender, EventArgs e)
         {
             //some bad code here, if you want layout beautiful, change the layout to code.
-            txtAudioCreated.Width = btnOpenFolder.Left - DpiHelper.GetScaledValue(12, ScaleXY.X);
+            txtAudioCreated.Width = btnOpenFolder.Left - DpiProcessor.GetScaledValue(12, ScaleXY.X);
             txtAudioCreated.Top = btnOpenFolder.Top + (btnOpenFolder.Height - txtAudioCreated.Height) / 2;
 
             lblOutputTitle.Top = btnTextToAudioPlay.Top + (btnTextToAudioPlay.Height - lblOutputTitle.Height) / 2;
             lblTextToAudioProgress.Top = btnTextToAudioPlay.Top + (btnTextToAudioPlay.Height - lblTextToAudioProgress.Height) / 2;
-            lblTextToAudioProgress.Left = lblOutputTitle.Right + DpiHelper.GetScaledValue(4, ScaleXY.X);
+            lblTextToAudioProgress.Left = lblOutputTitle.Right + DpiProcessor.GetScaledValue(4, ScaleXY.X);
             pnlTextToAudio.Invalidate();
         }
 
@@ -379,7 +384,7 @@ namespace Zenvitor.AudioRecorder.Controls
         {
             if (!Directory.Exists(AppConfig.TextToAudioOutputDir))
             {
-                AppConfig.TextToAudioOutputDir = FileDirectoryHelper.DefaultTextToAudioOutputDir;
+                AppConfig.TextToAudioOutputDir = FileDirectoryProcessor.DefaultTextToAudioOutputDir;
             }
             txtAudioCreated.Text = AppConfig.TextToAudioOutputDir;
         }
@@ -414,7 +419,7 @@ namespace Zenvitor.AudioRecorder.Controls
             lblInputTitle.Font = lblOutputTitle.Font = Fonts.Font12Bold;
             lblInputTitle.ForeColor = lblOutputTitle.ForeColor = Color.FromArgb(65, 65, 65);
 
-            btnOpenFolder.ImageSize = DpiHelper.GetScaledSize(20, 20);
+            btnOpenFolder.ImageSize = DpiProcessor.GetScaledSize(20, 20);
             btnOpenFolder.SetImages(ResMgr.Table.OpenFolderBtnNormal, ResMgr.Table.OpenFolderBtnHover, ResMgr.Table.OpenFolderBtnDown);
         }
 
@@ -424,30 +429,30 @@ namespace Zenvitor.AudioRecorder.Controls
             this.SuspendLayout();
             lblTitle.Top = (pnlTop.Height - lblTitle.Height) / 2;
             btnFeedback.UpdateWidth();
-            btnFeedback.Left = pnlTop.Width - DpiHelper.GetScaledValue(16, ScaleXY.X) - btnFeedback.Width;
+            btnFeedback.Left = pnlTop.Width - DpiProcessor.GetScaledValue(16, ScaleXY.X) - btnFeedback.Width;
 
             chkUseCloud.UpdateWidth();
-            chkUseCloud.Location = new Point(lnkAudioToText.Right + DpiHelper.GetScaledValue(8, ScaleXY.X), lnkAudioToText.Top + (lnkAudioToText.Height - chkUseCloud.Height) / 2);
+            chkUseCloud.Location = new Point(lnkAudioToText.Right + DpiProcessor.GetScaledValue(8, ScaleXY.X), lnkAudioToText.Top + (lnkAudioToText.Height - chkUseCloud.Height) / 2);
 
             this.ResumeLayout();
         }
         private void OnLanguageChanged()
         {
-            btnFeedback.CustomText = LangEx.Get("Feedback");
-            lblTitle.Text = string.Format("{0}", LangEx.Get("TextToAudio"));
-            lnkAudioToText.Text = LangEx.Get("AudioToText");
-            lblInputTitle.Text = LangEx.Get("Input"); lblOutputTitle.Text = LangEx.Get("Output");
-            lblTextToAudioProgress.Text = LangEx.Get("Converting");
-            lblInputTextToAudio.Text = LangEx.Get("InputTextToAudio"); btnConvertTextToAudio.CustomText = LangEx.Get("Convert");
-            btnCancelTextToAudio.CustomText = LangEx.Get("Cancel");
-            btnTextToAudioClear.CustomText = LangEx.Get("ClearAll");
-            btnTextToAudioPaste.CustomText = LangEx.Get("PasteFromClipboard");
-            btnTextToAudioDir.CustomText = LangEx.Get("OpenFolder");
-            btnOpenFolder.ToolTipText = LangEx.Get("OpenFolder"); btnTextToAudioPlay.CustomText = LangEx.Get("Play");
-            chkUseCloud.CustomText = LangEx.Get("UseCloudTextToAudio");
+            btnFeedback.CustomText = Lang.Get("Feedback");
+            lblTitle.Text = string.Format("{0}", Lang.Get("TextToAudio"));
+            lnkAudioToText.Text = Lang.Get("AudioToText");
+            lblInputTitle.Text = Lang.Get("Input"); lblOutputTitle.Text = Lang.Get("Output");
+            lblTextToAudioProgress.Text = Lang.Get("Converting");
+            lblInputTextToAudio.Text = Lang.Get("InputTextToAudio"); btnConvertTextToAudio.CustomText = Lang.Get("Convert");
+            btnCancelTextToAudio.CustomText = Lang.Get("Cancel");
+            btnTextToAudioClear.CustomText = Lang.Get("ClearAll");
+            btnTextToAudioPaste.CustomText = Lang.Get("PasteFromClipboard");
+            btnTextToAudioDir.CustomText = Lang.Get("OpenFolder");
+            btnOpenFolder.ToolTipText = Lang.Get("OpenFolder"); btnTextToAudioPlay.CustomText = Lang.Get("Play");
+            chkUseCloud.CustomText = Lang.Get("UseCloudTextToAudio");
             // The tooltip's number comes from the same constant as the cloud length limit, so both
             // always agree.
-            chkUseCloud.TooltipText = LangEx.Get("ChartersLimited").Replace("[#Num#]", cloudTextLimit.ToString());
+            chkUseCloud.TooltipText = Lang.Get("ChartersLimited").Replace("[#Num#]", cloudTextLimit.ToString());
 
             UpdateLeftCharsCount();
             UpdateLayout();

@@ -217,7 +217,7 @@ namespace Zenvitor.AudioRecorder.Data
         public DownTrack(string url, string file)
         {
             this.ID = Guid.NewGuid().ToString();
-            this.DownloadState = enumDownloadState.Paused;
+            this.DownloadState = enumDownloadState.STATE_PAUSED;
             this.DownloadQuality = GetDownloadQuality();
             this.DownloadFormat = GetDownloadFormat();
             this.CreateTime = DateTime.Now;
@@ -236,7 +236,7 @@ namespace Zenvitor.AudioRecorder.Data
             this.ID3Album = item.AlbumName;
             this.ID3Title = item.TrackName;
             this.Duration = item.Duration;
-            this.DownloadState = enumDownloadState.Paused;
+            this.DownloadState = enumDownloadState.STATE_PAUSED;
             this.DownloadQuality = GetDownloadQuality();
             this.DownloadFormat = GetDownloadFormat();
             this.CreateTime = DateTime.Now;
@@ -305,7 +305,7 @@ namespace Zenvitor.AudioRecorder.Data
         /// </summary>
         public void StartDownload()
         {
-            if (downloader != null && downloader.State == enumDownloadState.Paused)
+            if (downloader != null && downloader.State == enumDownloadState.STATE_PAUSED)
             {
                 try
                 {
@@ -326,7 +326,7 @@ namespace Zenvitor.AudioRecorder.Data
         {
             if (downloader != null)
             {
-                if (downloader.State == enumDownloadState.Downloading || downloader.State == enumDownloadState.Converting)
+                if (downloader.State == enumDownloadState.STATE_DOWNLOADING || downloader.State == enumDownloadState.STATE_PROCESSING)
                 {
                     try
                     {
@@ -375,7 +375,7 @@ namespace Zenvitor.AudioRecorder.Data
             if (sender != downloader) return;
 
             DownloadState = e.State;
-            if (DownloadState == enumDownloadState.Failed)
+            if (DownloadState == enumDownloadState.STATE_ERROR)
             {
                 // Speed is zeroed so a failed track shows no rate; the URL is reported as failed
                 // only when one was set.
@@ -385,7 +385,7 @@ namespace Zenvitor.AudioRecorder.Data
                     App.Report.AddDownloadUrl(Url, false);
                 }
             }
-            else if (DownloadState == enumDownloadState.Completed)
+            else if (DownloadState == enumDownloadState.STATE_COMPLETED)
             {
                 // The Downloader's output file may differ from the planned path; FullPath is
                 // switched to it before the file is read for size and duration.

@@ -5,9 +5,7 @@
  * fields apply.
  */
 using System;
-using ApBll.Identify;
 using Zenvitor.iTunes;
-using Zenvitor.Identify.Bll;
 using Zenvitor.AudioRecorder.Data;
 
 namespace Zenvitor.AudioRecorder.Data

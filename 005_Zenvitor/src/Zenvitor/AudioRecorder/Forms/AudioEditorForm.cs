@@ -731,14 +731,14 @@ namespace Zenvitor.AudioRecorder.Forms
                 this.lblStatus.Text = this.GetEditorStateDescStr(e);
                 switch (e.State)
                 {
-                    case enumEditorState.LOADING:
+                    case enumEditorState.Loading:
                     // Loading and exporting lock the file-dependent controls and show the percent
                     // label, which the progress events update.
-                    case enumEditorState.EXPORTING:
+                    case enumEditorState.Exporting:
                         this.EnableItemsWhenFileLoaded(false);
                         this.lblStatusProcess.Visible = true;
                         break;
-                    case enumEditorState.ANALYZING_WAVEFORM:
+                    case enumEditorState.Decoding:
                         this.lblStatusProcess.Visible = true;
                         this.EnableItemsWhenFileLoaded(false);
                         // Order matters: EnableItemsWhenFileLoaded(false) disables btnPlayAll
@@ -747,7 +747,7 @@ namespace Zenvitor.AudioRecorder.Forms
                         this.EnableItemsWhenSelectionChanged(false);
                         this.ResetPlaybackItems(false);
                         break;
-                    case enumEditorState.FILE_LOADED:
+                    case enumEditorState.Loaded:
                         this.lblStatusProcess.Visible = false;
                         this.EnableItemsWhenFileLoaded(true);
                         // If EditorTitle is "Editor" and FileName is "a.wav", the title becomes
@@ -755,7 +755,7 @@ namespace Zenvitor.AudioRecorder.Forms
                         // trailing space.
                         this.SetTitle(string.Format("{0} {1}", Lang.Get("EditorTitle"), this.FileObj != null? " -" + this.FileObj.FileName : ""));
                         break;
-                    case enumEditorState.FILE_EXPORTED:
+                    case enumEditorState.Exported:
                         // The exported file becomes the current file. The title, the exported-file
                         // link and the next default export path all refer to it from here on.
                         this.FileObj = new FileRelatedObject(e.ExportedFile);
@@ -866,7 +866,7 @@ namespace Zenvitor.AudioRecorder.Forms
                 {
                     switch (state)
                     {
-                        case enumPlayerState.PLAYING_ALL:
+                        case enumPlayerState.PlayAllSection:
                             // Starting the whole file clears any selection-playing state and
                             // restores that button's play image. Play All switches to the pause
                             // image, so its next click pauses.
@@ -882,7 +882,7 @@ namespace Zenvitor.AudioRecorder.Forms
                                 ResMgr.Table.EditorPauseHover, ResMgr.Table.EditorPauseDown);
                             this.btnStop.Enabled = true;
                             break;
-                        case enumPlayerState.PLAYING_SEL:
+                        case enumPlayerState.PlaySelectedSection:
                             // The mirror case: the selection button shows pause and any Play All
                             // state is cleared.
                             this.playerPaused = false;
@@ -897,7 +897,7 @@ namespace Zenvitor.AudioRecorder.Forms
                                 ResMgr.Table.EditorPauseHover, ResMgr.Table.EditorPauseDown);
                             this.btnStop.Enabled = true;
                             break;
-                        case enumPlayerState.PLAY_PAUSED:
+                        case enumPlayerState.Paused:
                             // Only the active button gets its play image back, and the playing
                             // flag stays set, so that button's next click calls Resume.
                             this.playerPaused = true;
@@ -912,7 +912,7 @@ namespace Zenvitor.AudioRecorder.Forms
                                     ResMgr.Table.EditorPlaySelHover, ResMgr.Table.EditorPlaySelDown);
                             }
                             break;
-                        case enumPlayerState.PLAY_STOPED:
+                        case enumPlayerState.Stopped:
                             this.playerPaused = false;
                             this.playerPlayingAll = false;
                             this.playerPlayingSel = false;
@@ -1006,11 +1006,11 @@ namespace Zenvitor.AudioRecorder.Forms
                 this.log.InfoFormat("Exporting file, {0}.", path);
                 if (this.rbtnExportFull.Checked)
                 {
-                    this.editor.Export(this.GetExportFormat(), this.GetExportQuality(), enumExportRange.RANGE_ALL, path);
+                    this.editor.Export(this.GetExportFormat(), this.GetExportQuality(), enumExportRange.All, path);
                 }
                 else if (this.rbtnExportSelection.Checked && this.SelectionDuration > 0)
                 {
-                    this.editor.Export(this.GetExportFormat(), this.GetExportQuality(), enumExportRange.RANGE_SEL, path);
+                    this.editor.Export(this.GetExportFormat(), this.GetExportQuality(), enumExportRange.Selection, path);
                 }
             }
             catch (Exception exp)
@@ -1059,27 +1059,27 @@ namespace Zenvitor.AudioRecorder.Forms
             // editor's own message instead of a translated string.
             switch (e.State)
             {
-                case enumEditorState.NONE:
+                case enumEditorState.Unknown:
                     return Lang.Get("");
-                case enumEditorState.PREPARING:
+                case enumEditorState.Prepareing:
                     return Lang.Get("Preparing");
-                case enumEditorState.IDLE:
+                case enumEditorState.Idle:
                     return Lang.Get("RecordStatusIdle");
-                case enumEditorState.LOADING:
+                case enumEditorState.Loading:
                     return Lang.Get("Loading");
-                case enumEditorState.ANALYZING_WAVEFORM:
+                case enumEditorState.Decoding:
                     return Lang.Get("EditorAnalyzingWaveform");
-                case enumEditorState.FILE_LOADED:
+                case enumEditorState.Loaded:
                     return Lang.Get("RecordStatusIdle");
-                case enumEditorState.EDITING:
+                case enumEditorState.Editing:
                     return Lang.Get("Editing");
-                case enumEditorState.FILE_EDITED:
+                case enumEditorState.Editted:
                     return Lang.Get("RecordStatusIdle");
-                case enumEditorState.EXPORTING:
+                case enumEditorState.Exporting:
                     return Lang.Get("Exporting") + "...";
-                case enumEditorState.FILE_EXPORTED:
+                case enumEditorState.Exported:
                     return Lang.Get("RecordStatusIdle");
-                case enumEditorState.ERROE_OCCURRED:
+                case enumEditorState.Failed:
                     return e.ErrorMessage;
             }
             // Any state not listed above is shown by its enum name.
@@ -1119,20 +1119,20 @@ namespace Zenvitor.AudioRecorder.Forms
             // through to the reset below.
             if (AppConfig.EditorOutputQuality == "Standard")
             {
-                return enumExportQuality.QUALITY_STD;
+                return enumExportQuality.medium;
             }
             if (AppConfig.EditorOutputQuality == "High")
             {
-                return enumExportQuality.QUALITY_HIGH;
+                return enumExportQuality.best;
             }
             if (AppConfig.EditorOutputQuality == "Low")
             {
-                return enumExportQuality.QUALITY_LOW;
+                return enumExportQuality.low;
             }
             // Any unrecognised value, null included, is written back as "Standard", and that
             // quality is used for this export.
             AppConfig.EditorOutputQuality = "Standard";
-            return enumExportQuality.QUALITY_STD;
+            return enumExportQuality.medium;
         }
 
         /// <summary>

@@ -59,6 +59,11 @@ namespace Zenvitor.AudioRecorder.Forms
             }
         }
 
+        /// <summary>
+        /// False keeps Cancel disabled for the whole run, e.g. for an export.
+        /// </summary>
+        public bool EnableCancel { get; set; } = true;
+
         public FileRelatedObject FileObject
         {
             get
@@ -176,22 +181,22 @@ namespace Zenvitor.AudioRecorder.Forms
             SafeCallback callback = delegate
             {
                 // Both end states close a modal form by setting DialogResult to OK.
-                if (e.State == enumEditorState.Stopped || e.State == enumEditorState.Analyzed)
+                if (e.State == enumEditorState.Idle || e.State == enumEditorState.Loaded)
                 {
                     this.DialogResult = System.Windows.Forms.DialogResult.OK;
                 }
-                else if (e.State == enumEditorState.Refreshing)
+                else if (e.State == enumEditorState.Loading)
                 {
                     this.progressBar.Value = 0;
                     this.UpdateProcess();
                 }
-                else if (e.State == enumEditorState.Analyzing)
+                else if (e.State == enumEditorState.Decoding)
                 {
                     this.progressBar.Value = 0;
                     this.UpdateProcess();
                     // Cancel starts disabled in the designer and is only enabled once analysis
                     // starts.
-                    btnCancel.Enabled = true;
+                    btnCancel.Enabled = EnableCancel;
                 }
             };
             this.SafeInvokeCallback(callback);
@@ -211,9 +216,9 @@ namespace Zenvitor.AudioRecorder.Forms
         {
             switch (state)
             {
-                case enumEditorState.Refreshing:
+                case enumEditorState.Loading:
                     return Lang.Get("Loading") + "...";
-                case enumEditorState.Analyzing:
+                case enumEditorState.Decoding:
                     return Lang.Get("EditorAnalyzingWaveform") + "...";
                 default:
                     return "";

@@ -143,7 +143,7 @@ namespace Zenvitor.AudioRecorder.Forms
         {
             if (this.TrackFile == null) return;
 
-            if (!Tag.RemoveTag(this.TrackFile.FullPath))
+            if (!Zenvitor.Utils.ID3.Tag.RemoveTag(this.TrackFile.FullPath))
             {
                 log.ErrorFormat(@"Failed to clear id3 tag of file, {0}.", this.TrackFile.FullPath);
             }
@@ -203,7 +203,7 @@ namespace Zenvitor.AudioRecorder.Forms
 
             // On failure this returns before the Track or Saved change, so the Track keeps its old
             // values.
-            if (!Tag.SaveTag(this.TrackFile.FullPath, this.id3Tag))
+            if (!Zenvitor.Utils.ID3.Tag.SaveTag(this.TrackFile.FullPath, this.id3Tag))
             {
                 log.ErrorFormat(@"Failed to save id3 tag to file, {0}.", TrackFile.FullPath);
 
@@ -263,7 +263,7 @@ namespace Zenvitor.AudioRecorder.Forms
 
             if (TrackFile != null)
             {
-                this.id3Tag = Tag.GetTag(TrackFile.FullPath, true);
+                this.id3Tag = Zenvitor.Utils.ID3.Tag.GetTag(TrackFile.FullPath, true);
             }
 
             this.txtTitle.Text = null == id3Tag ? "" : id3Tag.Title;

@@ -136,7 +136,7 @@ namespace Zenvitor.AudioRecorder.Forms
         /// Creates a feedback request describing this application, prefills the contact with the
         /// registered email, attaches the log files and then starts the request.
         /// </summary>
-        private void ShowFeedback()
+        internal void ShowFeedback()
         {
             Feedback f = new Feedback(App.ReportName, App.Version, AppConfig.AppLanguage, AppConfig.AppType, 
                                                                                                         true);

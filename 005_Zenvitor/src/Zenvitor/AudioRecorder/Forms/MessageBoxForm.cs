@@ -12,7 +12,6 @@ using System;
 using System.Windows.Forms;
 using System.Drawing;
 using Zenvitor.CommUtilities;
-using Zenvitor.AudioRecorder.UserSettings;
 
 namespace Zenvitor.AudioRecorder.Forms
 {

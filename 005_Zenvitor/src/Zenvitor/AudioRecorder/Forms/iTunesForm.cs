@@ -352,7 +352,7 @@ namespace Zenvitor.AudioRecorder.Forms
                 string outFile = GetTranerferedFileName(info.FileName);
 
                 // convert to mp3
-                convertor = new Converter(info.FileName, outFile, "MP3", enumOutputQuality.STANDARD, "");
+                convertor = new Converter(info.FileName, outFile, "MP3", enumOutputQuality.Standard, "");
 
                 // register event handler
                 convertor.onConvertStateChanged += delegate(Converter sender, ConverterEventArgs e)
@@ -360,7 +360,7 @@ namespace Zenvitor.AudioRecorder.Forms
                     // States other than these three are ignored and the wait goes on.
                     switch (e.State)
                     {
-                        case enumConvertState.convertError:
+                        case enumConvertState.STATE_ERROR:
                             converting = false;
                             log.ErrorFormat("Convert error, {0}.", e.FileName);
                             OnTransferFinished(info, row, true, true); // failed to transfer
@@ -368,13 +368,13 @@ namespace Zenvitor.AudioRecorder.Forms
 
                         // notify is false here, so a stopped conversion marks the row Failed
                         // without a message box, unlike a conversion error.
-                        case enumConvertState.convertAbort:
+                        case enumConvertState.STATE_STOPPED:
                             log.ErrorFormat("Convert stopped, {0}.", e.FileName);
                             OnTransferFinished(info, row, true, false); // failed to transfer
                             converting = false;
                             break;
 
-                        case enumConvertState.convertComplete:
+                        case enumConvertState.STATE_COMPLETED:
                             log.InfoFormat("Convert completed, {0}.", e.FileName);
                             finished = true;
                             converting = false;

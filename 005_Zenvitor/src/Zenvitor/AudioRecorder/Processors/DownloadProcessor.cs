@@ -271,14 +271,14 @@ namespace Zenvitor.AudioRecorder.Processors
                     dtrack.WaittingStart = false;
                     downloadingCount++;
                 }
-                else if (dtrack.DownloadState == MusicDownloader.enumDownloadState.Completed)
+                else if (dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_COMPLETED)
                 {
                     //finished
                     finishedTracks.Add(dtrack);
                 }
-                else if (dtrack.DownloadState == MusicDownloader.enumDownloadState.Downloading
-                    || dtrack.DownloadState == MusicDownloader.enumDownloadState.Paused
-                    || dtrack.DownloadState == MusicDownloader.enumDownloadState.Starting)
+                else if (dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_DOWNLOADING
+                    || dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_PAUSED
+                    || dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_CONNECTION)
                 {
                     //in downloading
                     downloadingCount++;
@@ -297,7 +297,7 @@ namespace Zenvitor.AudioRecorder.Processors
                 // Waiting state.
                 if (track != null && track.WaittingStart
                     && !track.GettingUrl
-                    && track.DownloadState == MusicDownloader.enumDownloadState.Waiting)
+                    && track.DownloadState == MusicDownloader.enumDownloadState.STATE_PAUSED)
                 {
                     track.StartDownload();
                     track.WaittingStart = false;

@@ -28,7 +28,7 @@ namespace Zenvitor.AudioRecorder.Processors
         /// These hold empty strings only until the static constructor fills them, which happens
         /// before any property can be read.
         /// </summary>
-        private static string defaultOutputDir = "", defaultRecordingOutputDir = "", defaultDownloadOutputDir = "", defaultEditorOutputDir = "", defaultConvertOutputDir = "";
+        private static string defaultOutputDir = "", defaultRecordingOutputDir = "", defaultDownloadOutputDir = "", defaultEditorOutputDir = "", defaultConvertOutputDir = "", defaultTextToAudioOutputDir = "";
 
         public static string DefaultRecordingOutputDir
         {
@@ -48,6 +48,11 @@ namespace Zenvitor.AudioRecorder.Processors
         public static string DefaultConvertOutputDir
         {
             get { return defaultConvertOutputDir; }
+        }
+
+        public static string DefaultTextToAudioOutputDir
+        {
+            get { return defaultTextToAudioOutputDir; }
         }
 
         /// <summary>
@@ -267,6 +272,12 @@ namespace Zenvitor.AudioRecorder.Processors
             {
                 // Failed, using defaultOutputDir
                 defaultConvertOutputDir = defaultOutputDir;
+            }
+
+            defaultTextToAudioOutputDir = Path.Combine(defaultOutputDir, "TextToAudio\\");
+            if (!CreateDir(defaultTextToAudioOutputDir))
+            {
+                defaultTextToAudioOutputDir = defaultOutputDir;
             }
         }
 

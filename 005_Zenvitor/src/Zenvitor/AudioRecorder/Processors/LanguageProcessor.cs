@@ -19,6 +19,7 @@ using Zenvitor.AudioConverter;
 using Zenvitor.AudioEditor;
 using Zenvitor.iTunes;
 using Zenvitor.AudioLibrary;
+using LangInfo = Zenvitor.CommUtilities.LangInfo;
 
 namespace Zenvitor.AudioRecorder.Processors
 {
@@ -88,6 +89,46 @@ namespace Zenvitor.AudioRecorder.Processors
             {
                 log.ErrorFormat("Error in changing language, {0}, {1}.", info.LanguageName, ex.Message);
             }
+        }
+
+        /// <summary>
+        /// Fills the menu with one item per language, as MainLangMenu does: the display name and
+        /// image, the language in use checked. A click switches to that language, and every change
+        /// moves the check mark.
+        /// </summary>
+        public static void LoadUILangItems(ToolStripMenuItem parent)
+        {
+            parent.DropDownItems.Clear();
+            if (Lang.LangInfos == null)
+            {
+                log.Error("Lang info is null.");
+                return;
+            }
+
+            foreach (LangInfo info in Lang.LangInfos)
+            {
+                if (info == null)
+                {
+                    continue;
+                }
+                var item = new ToolStripMenuItem(info.DisplayName, info.Image) { Tag = info };
+                item.Click += (s, e) => ChangedLanguage((LangInfo)((ToolStripMenuItem)s).Tag);
+                parent.DropDownItems.Add(item);
+            }
+
+            LangChangedEventHanler check = () =>
+            {
+                foreach (ToolStripItem item in parent.DropDownItems)
+                {
+                    var menuItem = item as ToolStripMenuItem;
+                    if (menuItem != null)
+                    {
+                        menuItem.Checked = CurLangInfo != null && ((LangInfo)menuItem.Tag).LanguageName == CurLangInfo.LanguageName;
+                    }
+                }
+            };
+            check();
+            LanguageChanged += check;
         }
 
         /// <summary>

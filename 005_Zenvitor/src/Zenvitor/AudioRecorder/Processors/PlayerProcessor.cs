@@ -337,8 +337,8 @@ namespace Zenvitor.AudioRecorder.Processors
             // Any other state leaves the current item unchanged.
             switch (state)
             {
-                case enumPlayerState.Stopped:
-                case enumPlayerState.PlayEnded:
+                case enumPlayerState.STATE_STOPPED:
+                case enumPlayerState.STATE_NONE:
                     // reset the playing current item when is playing finished
                     SetPlayingItem(null, null, null);
                     break;
@@ -607,8 +607,8 @@ namespace Zenvitor.AudioRecorder.Processors
                     return true;
                 }
 
-                if (Player.Status != enumPlayerState.Stopped &&
-                    Player.Status != enumPlayerState.PlayEnded)
+                if (Player.Status != enumPlayerState.STATE_STOPPED &&
+                    Player.Status != enumPlayerState.STATE_NONE)
                 {
                     return true;
                 }
@@ -632,8 +632,8 @@ namespace Zenvitor.AudioRecorder.Processors
                     return true;
                 }
 
-                if (Player.Status != enumPlayerState.Stopped &&
-                    Player.Status != enumPlayerState.PlayEnded)
+                if (Player.Status != enumPlayerState.STATE_STOPPED &&
+                    Player.Status != enumPlayerState.STATE_NONE)
                 {
                     return true;
                 }

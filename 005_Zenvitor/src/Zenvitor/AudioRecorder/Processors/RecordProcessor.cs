@@ -233,7 +233,7 @@ namespace Zenvitor.AudioRecorder.Processors
                 {
                     Pause();
                 }
-                else if (Rec.Status == enumRecState.Pause)
+                else if (Rec.Status == enumRecState.Paused)
                 {
                     Resume();
                 }

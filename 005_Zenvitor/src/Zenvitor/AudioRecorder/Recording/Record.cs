@@ -37,7 +37,7 @@ namespace Zenvitor.AudioRecorder.Recording
         /// </summary>
         public Record()
         {
-            this.StopType = enumRecStopType.Default;
+            this.StopType = enumRecStopType.NoStop;
             this.StopDuration = long.MaxValue;
             FileFormat = "MP3";
         }

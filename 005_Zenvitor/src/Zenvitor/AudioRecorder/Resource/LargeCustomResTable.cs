@@ -2928,6 +2928,81 @@ namespace Zenvitor.AudioRecorder.Resource
             get { return ResourceCustom.id3_clear_down_x2; }
         }
 
+        public Image LeftAudioToTextNormal
+        {
+            get { return ResourceCustom.audiototext_left_normal_x2; }
+        }
+
+        public Image LeftAudioToTextHover
+        {
+            get { return ResourceCustom.audiototext_left_hover_x2; }
+        }
+
+        public Image LeftTextToAudioNormal
+        {
+            get { return ResourceCustom.texttoaudio_left_normal_x2; }
+        }
+
+        public Image LeftTextToAudioHover
+        {
+            get { return ResourceCustom.texttoaudio_left_hover_x2; }
+        }
+
+        public Image MenuCDBurnerNormal
+        {
+            get { return ResourceCustom.cdburner_x2; }
+        }
+
+        public Image MenuCDBurnerHover
+        {
+            get { return ResourceCustom.cdburner_hover_x2; }
+        }
+
+        public Image MenuCDRipperNormal
+        {
+            get { return ResourceCustom.cdripper_x2; }
+        }
+
+        public Image MenuCDRipperHover
+        {
+            get { return ResourceCustom.cdripper_hover_x2; }
+        }
+
+        public Image UserGuideNormal
+        {
+            get { return ResourceCustom.user_guide_x2; }
+        }
+
+        public Image UserGuideHover
+        {
+            get { return ResourceCustom.user_guide_hover_x2; }
+        }
+
+        public Image ForumNormal
+        {
+            get { return ResourceCustom.forum_x2; }
+        }
+
+        public Image ForumHover
+        {
+            get { return ResourceCustom.forum_hover_x2; }
+        }
+
+        public Image PurchaseNormal
+        {
+            get { return ResourceCustom.purchase_normal_x2; }
+        }
+
+        public Image PurchaseHover
+        {
+            get { return ResourceCustom.purchase_hover_x2; }
+        }
+
+        public Image PurchaseDown
+        {
+            get { return ResourceCustom.purchase_down_x2; }
+        }
+
         /// <summary>
         /// These return System.Drawing.Icon rather than Image, so they can be assigned where an
         /// Icon is required, such as Form.Icon or NotifyIcon.Icon.

@@ -910,6 +910,23 @@ namespace Zenvitor.AudioRecorder.Resource
         public Image ID3ImageClearHover { get { return Resource.ResourceCustom.id3_clear_hover; } }
         public Image ID3ImageClearDown { get { return Resource.ResourceCustom.id3_clear_down; } }
 
+        // pages and menu items of the main window
+        public Image LeftAudioToTextNormal { get { return Resource.ResourceCustom.audiototext_left_normal; } }
+        public Image LeftAudioToTextHover { get { return Resource.ResourceCustom.audiototext_left_hover; } }
+        public Image LeftTextToAudioNormal { get { return Resource.ResourceCustom.texttoaudio_left_normal; } }
+        public Image LeftTextToAudioHover { get { return Resource.ResourceCustom.texttoaudio_left_hover; } }
+        public Image MenuCDBurnerNormal { get { return Resource.ResourceCustom.cdburner; } }
+        public Image MenuCDBurnerHover { get { return Resource.ResourceCustom.cdburner_hover; } }
+        public Image MenuCDRipperNormal { get { return Resource.ResourceCustom.cdripper; } }
+        public Image MenuCDRipperHover { get { return Resource.ResourceCustom.cdripper_hover; } }
+        public Image UserGuideNormal { get { return Resource.ResourceCustom.user_guide; } }
+        public Image UserGuideHover { get { return Resource.ResourceCustom.user_guide_hover; } }
+        public Image ForumNormal { get { return Resource.ResourceCustom.forum; } }
+        public Image ForumHover { get { return Resource.ResourceCustom.forum_hover; } }
+        public Image PurchaseNormal { get { return Resource.ResourceCustom.purchase_normal; } }
+        public Image PurchaseHover { get { return Resource.ResourceCustom.purchase_hover; } }
+        public Image PurchaseDown { get { return Resource.ResourceCustom.purchase_down; } }
+
         // icon
         public Icon AppIcon { get { return Resource.ResourceCustom.audio_recorder; } }
         /// <summary>

@@ -290,7 +290,7 @@ namespace Zenvitor.AudioRecorder.ScheduleTask
             log.DebugFormat("{0}: OnTaskStopped {1}.", Name, reason.ToString());
 
             // 停止录音，如果存在
-            if (Zenvitor.RecordAudio.Rec.Status == Zenvitor.RecordAudio.enumRecState.recording)
+            if (Zenvitor.RecordAudio.Rec.Status == Zenvitor.RecordAudio.enumRecState.Rec)
             {
                 RecordProcessor.Stop();
             }
@@ -431,7 +431,7 @@ namespace Zenvitor.AudioRecorder.ScheduleTask
             {
                 int pendingCount = 0;
                 while (pendingCount < 10
-                    && (RecordProcessor.IsRecording || (Zenvitor.RecordAudio.Rec.Status != Zenvitor.RecordAudio.enumRecState.stopped && Zenvitor.RecordAudio.Rec.Status != Zenvitor.RecordAudio.enumRecState.error)))
+                    && (RecordProcessor.IsRecording || (Zenvitor.RecordAudio.Rec.Status != Zenvitor.RecordAudio.enumRecState.Stopped && Zenvitor.RecordAudio.Rec.Status != Zenvitor.RecordAudio.enumRecState.Error)))
                 {
                     log.WarnFormat("Task {0}: Pending for reapeat starting, cur rec status is {1}, process record {2}.",
                         Name, Zenvitor.RecordAudio.Rec.Status.ToString(), RecordProcessor.IsRecording.ToString());
@@ -479,7 +479,7 @@ namespace Zenvitor.AudioRecorder.ScheduleTask
         private void CreateRecord()
         {
             record = new Record();
-            record.StopType = Zenvitor.RecordAudio.enumRecStopType.CUT_BY_TIME;
+            record.StopType = Zenvitor.RecordAudio.enumRecStopType.StopAfter;
             record.StopDuration = Duration * 1000;
             record.FileFormat = AppConfig.RecAudioFormat;
             record.OutputFile = GetTaskRecordOutputFileName(record.FileFormat);

@@ -16,6 +16,16 @@ namespace Zenvitor.AudioRecorder.Utilities
             try
             {
                 mutex = new Mutex(true, System.Reflection.Assembly.GetEntryAssembly().FullName, out ret);
+                // Under Mono a named mutex is seen by its own process only; a lock on a file of the
+                // user guards across processes there.
+                if (ret && System.Environment.OSVersion.Platform == System.PlatformID.Unix)
+                {
+                    ret = false;
+                    lockFile = new System.IO.FileStream(System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData, System.Environment.SpecialFolderOption.Create),
+                        System.Reflection.Assembly.GetEntryAssembly().GetName().Name + ".lock"), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite);
+                    lockFile.Lock(0, 1);
+                    ret = true;
+                }
             }
             catch
             {
@@ -32,6 +42,10 @@ namespace Zenvitor.AudioRecorder.Utilities
                 {
                     mutex.Close();
                 }
+                if (lockFile != null)
+                {
+                    lockFile.Close();
+                }
             }
             catch
             {
@@ -39,5 +53,6 @@ namespace Zenvitor.AudioRecorder.Utilities
         }
 
         private static Mutex mutex;     // 用来确定只有单个实例运行
+        private static System.IO.FileStream lockFile;
     }
 }

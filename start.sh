@@ -1,0 +1,11 @@
+#!/bin/sh
+# Starts Zenvitor: builds it when it isn't built yet, starts the stand-in server (stubs/server) and runs the program
+# under Mono, in Xvfb when there is no display. Arguments go to the program (e.g. /autoStart).
+cd "$(dirname "$0")"
+BIN=005_Zenvitor/src/Zenvitor/AudioRecorder/bin/Debug
+[ -f "$BIN/Zenvitor.exe" ] || { sh stubs/native/build.sh && dotnet build Zenvitor.sln; } || exit 1
+eval "$(stubs/server/run.sh)" || exit 1
+export MONO_IOMAP=all
+cd "$BIN"
+if [ -n "$DISPLAY" ]; then exec mono Zenvitor.exe "$@"; fi
+exec xvfb-run -a -s '-screen 0 1280x1024x24' mono Zenvitor.exe "$@"
