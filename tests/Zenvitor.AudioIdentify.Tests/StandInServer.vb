@@ -10,9 +10,11 @@ Public Class StandInServer
 
     Private ReadOnly m_process As Process
     Public ReadOnly Port As Integer = FreePort()
+    ''' <summary>The folder of the server, with its yt-dlp stand-in.</summary>
+    Public Shared ReadOnly Folder As String = Path.Combine(RepoRoot(), "stubs", "server")
 
     Public Sub New()
-        Dim script = Path.Combine(RepoRoot(), "stubs", "server", "server.py")
+        Dim script = Path.Combine(Folder, "server.py")
         Dim psi As New ProcessStartInfo("python3", """" & script & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         psi.EnvironmentVariables("ZENVITOR_STUB_PORT") = CStr(Port)
         m_process = Process.Start(psi)
@@ -69,4 +71,9 @@ Public Class StandInServer
         Catch
         End Try
     End Sub
+End Class
+
+<CollectionDefinition("stub server")>
+Public Class StandInServerCollection
+    Implements ICollectionFixture(Of StandInServer)
 End Class

@@ -7,7 +7,7 @@ Imports Zenvitor.Radio
 <Collection("stub server")>
 Public Class RadioTests
 
-    Public Sub New(server As StubServer)
+    Public Sub New(server As StandInServer)
         Zenvitor.CommUtilities.Config.AppName = "Zenvitor.Radio.Tests"
         For Each f In Directory.GetFiles(Config.StationImageCacheDir)
             File.Delete(f)

@@ -14,9 +14,9 @@ Public Class MusicTests
         Public ReadOnly Errors As New List(Of String)
     End Class
 
-    Public Sub New(server As StubServer)
+    Public Sub New(server As StandInServer)
         Zenvitor.CommUtilities.Config.AppName = "Zenvitor.SearchMusic.Tests"
-        Zenvitor.MusicDownloader.Config.VideoHelperFile = Path.Combine(StubServer.Folder, "yt-dlp")
+        Zenvitor.MusicDownloader.Config.VideoHelperFile = Path.Combine(StandInServer.Folder, "yt-dlp")
     End Sub
 
     Private Function Search(keyword As String, type As enumSearchMusicType, Optional loadMore As Boolean = False) As Raised
