@@ -5,6 +5,9 @@ cd "$(dirname "$0")"
 BIN=005_Zenvitor/src/Zenvitor/AudioRecorder/bin/Debug
 [ -f "$BIN/Zenvitor.exe" ] || { sh stubs/native/build.sh && dotnet build Zenvitor.sln; } || exit 1
 eval "$(stubs/server/run.sh)" || exit 1
+# Windows Explorer stand-in (stubs/explorer): "open folder" hands the folder to xdg-open.
+export PATH="$PWD/stubs/explorer:$PATH"
+export ZENVITOR_VIDEO_HELPER="$PWD/stubs/server/yt-dlp"
 export MONO_IOMAP=all
 cd "$BIN"
 if [ -n "$DISPLAY" ]; then exec mono Zenvitor.exe "$@"; fi

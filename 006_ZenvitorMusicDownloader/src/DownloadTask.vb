@@ -69,6 +69,7 @@ Public Class DownloadTask
                     taskinfo.Quality = CommUtilities.Utils.GetXMLNodeAttributeValue(node, "quality", 0)
                     taskinfo.CreateTime = CommUtilities.Utils.GetXMLNodeAttributeValue(node, "time", Now.ToString)
                     taskinfo.Url = CommUtilities.Utils.GetXMLNodeInnerText(node, "url", "")
+                    taskinfo.Format = CommUtilities.Utils.GetXMLNodeAttributeValue(node, "format", "mp3")
                     taskinfo.OutputFile = CommUtilities.Utils.GetXMLNodeInnerText(node, "file", "")
                     taskinfo.Title = CommUtilities.Utils.GetXMLNodeInnerText(node, "title", "")
                     taskinfo.ID3Title = CommUtilities.Utils.GetXMLNodeInnerText(node, "ID3Title", "")
@@ -135,6 +136,7 @@ Public Class DownloadTask
             nodeItem.SetAttribute("state", taskinfo.State)
             nodeItem.SetAttribute("size", taskinfo.Size)
             nodeItem.SetAttribute("quality", taskinfo.Quality)
+            nodeItem.SetAttribute("format", taskinfo.Format)
             ' The time is stored as text and parsed back by LoadTask, so its format must convert
             ' both ways.
             nodeItem.SetAttribute("time", taskinfo.CreateTime)

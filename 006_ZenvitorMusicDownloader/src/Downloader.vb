@@ -171,7 +171,7 @@ Public Class Downloader
             If m_supportedSites Is Nothing Then
                 ' Loaded from the embedded resource once, sorted, and kept in the shared field.
                 ' GetSiteIndex returns positions in this sorted order.
-                m_supportedSites = CommUtilities.Utils.GetStringFromStream(CommUtilities.Utils.GetResource("YouTubeDL_Sites.txt")).Split(vbCrLf)
+                m_supportedSites = CommUtilities.Utils.GetStringFromStream(CommUtilities.Utils.GetResource("YouTubeDL_Sites.txt")).Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                 Array.Sort(m_supportedSites)
             End If
             Return m_supportedSites
@@ -432,7 +432,7 @@ Public Class Downloader
                 Log("Video title: " + item.Title)
                 ' Swaps in the smaller thumbnail file name and caches it under the page URL's
                 ' hash, which GetThumbnailImage(m_eventArgs.Url) later reads.
-                m_eventArgs.ThumbnailUrl = item.Thumbnail.Replace("maxresdefault.jpg", "default.jpg") ''default.jpg
+                m_eventArgs.ThumbnailUrl = (item.Thumbnail & "").Replace("maxresdefault.jpg", "default.jpg") ''default.jpg
                 Me.SaveThumbnail(m_eventArgs.ThumbnailUrl, m_eventArgs.Url)
 
                 ''# fetch real address
@@ -509,6 +509,11 @@ Public Class Downloader
                     End Try
 
                     ''# download
+                    ' A server that ignores the Range header sends the whole file again: start over.
+                    If m_startPos > 0 AndAlso m_httpResponse.StatusCode <> Net.HttpStatusCode.PartialContent Then
+                        m_fileStream.SetLength(0)
+                        m_startPos = 0
+                    End If
                     m_totalBytes = m_httpResponse.ContentLength + m_startPos
                     If m_totalBytes <= 0 Then
                         Log("Invalid content length", enumLogType.LOG_ERROR)
@@ -619,6 +624,11 @@ Public Class Downloader
         Catch ex As Exception
             Log(ex.ToString(), enumLogType.LOG_ERROR)
         End Try
+        ' Every attempt failed before the download began (no media info, no response, a bad URL).
+        If Not m_stopped AndAlso m_eventArgs.State = enumDownloadState.STATE_CONNECTION Then
+            m_eventArgs.ErrorMessage = "No attempt reached the media"
+            ChangeState(enumDownloadState.STATE_ERROR)
+        End If
     End Sub
 
     Private Sub _onConvertStateChanged(sender As Converter, e As ConverterEventArgs)

@@ -27,6 +27,7 @@ Public Class Player
     Private Shared m_currentPlayIndex As Integer = 0
     Private Shared m_playSuccess As Boolean = False
     Private Shared m_stoppedByUser As Boolean = False
+    Private Shared m_stopPending As Boolean = False
     Private Shared m_isInited As Boolean = False
     Private Shared m_playingStream As Integer = Integer.MinValue
     Private Shared m_dspHandle As Integer = Integer.MinValue
@@ -217,6 +218,13 @@ Public Class Player
                 Select Case withPlayer
                     Case enumPlayerType.PLAYER_AUTO
                         If uri.Scheme.ToLower.Trim = "file" Then
+                            ' A missing file is the player's error; no engine is tried for it.
+                            If Not IO.File.Exists(uri.LocalPath) Then
+                                m_lastErrorCode = enumPlayerErrorCode.ERR_FILE_DOES_NOT_EXIST
+                                m_lastErrorDesc = "File doesn't exist"
+                                UpdatePlayState(enumPlayerState.STATE_ERROR)
+                                Return False
+                            End If
                             Dim ext As String = IO.Path.GetExtension(url).ToLower()
                             ' These local types always go to WMP. Other local files try ZPlay
                             ' first and fall back to WMP, and non-file schemes always use WMP.
@@ -363,7 +371,11 @@ Public Class Player
                         m_playerZPlay.Close()
                         UpdatePlayState(enumPlayerState.STATE_STOPPED)
                     Case enumPlayerType.PLAYER_WMP
+                        ' WMP reports this stop later, when a play begun since must not hear it, so
+                        ' it is reported here as zPlay's is.
+                        m_stopPending = (m_playerState = enumPlayerState.STATE_PLAYING OrElse m_playerState = enumPlayerState.STATE_PAUSED)
                         m_playerWMP.Ctlcontrols.stop()
+                        UpdatePlayState(enumPlayerState.STATE_STOPPED)
                 End Select
             End If
         Catch
@@ -422,6 +434,10 @@ Public Class Player
                     m_playerState = enumPlayerState.STATE_PAUSED
                 Case WMPLib.WMPPlayState.wmppsStopped, WMPLib.WMPPlayState.wmppsReady
                     If e.newState = WMPLib.WMPPlayState.wmppsStopped Then
+                        If m_stopPending Then
+                            m_stopPending = False
+                            Return
+                        End If
                         ' Stopped without Stop being called and without ever reaching Playing
                         ' counts as a failed address, so the next address in m_urls is tried.
                         If Not m_stoppedByUser AndAlso Not m_playSuccess Then

@@ -1,5 +1,6 @@
-// Part of the stand-in for the Windows Media Player control: where the control would open a file or
-// address, ffprobe (Debian's ffmpeg) reads it and tells whether it holds audio and how long it lasts.
+// Part of the stand-ins for the Windows Media Player control and libZPlay (which compiles this file too):
+// where they would open a file or address, ffprobe (Debian's ffmpeg) reads it and tells whether it holds
+// audio and how long it lasts.
 using System;
 using System.Diagnostics;
 using System.Globalization;

@@ -63,7 +63,7 @@ namespace libZPlay
         public bool OpenFile(string FileName, TStreamFormat nFormat)
         {
             Close();
-            opened = Probe.Audio(FileName, out length, out error);
+            opened = WMPLib.Probe.Audio(FileName, out length, out error);
             return opened;
         }
 

@@ -5,4 +5,7 @@
 set -e
 cd "$(dirname "$0")"
 gcc -shared -fPIC -O2 -o libacrcloud_extr_windows.so acrcloud_extr.c -lm
-gcc -shared -fPIC -O2 -o libuser32.so user32.c
+gcc -shared -fPIC -O2 -o libuser32.so user32.c power.c
+# power.c: the shutdown calls of SystemOperation (kernel32, advapi32; ExitWindowsEx above in libuser32.so).
+gcc -shared -fPIC -O2 -o libkernel32.so power.c
+gcc -shared -fPIC -O2 -o libadvapi32.so power.c

@@ -226,6 +226,16 @@ namespace Zenvitor.AudioRecorder
                     case "TextToAudioShowIndex":
                         UpdateAudioTextTab();
                         break;
+                    case "RecHotkeyStart":
+                    case "RecHotkeyStop":
+                    case "RecHotkeyPause":
+                        {
+                            // A changed record hotkey replaces the registered ones at once.
+                            bool failed = false;
+                            HotkeyProcessor.UnRegisterHotkeys();
+                            RegisterHotkey(ref failed);
+                            break;
+                        }
                 }
             };
             //init content panel
@@ -823,7 +833,7 @@ namespace Zenvitor.AudioRecorder
             }
             else
             {
-                FileManager.OpenUrl(Url.Forum);
+                FileManager.OpenUrl(Url.HowToUse);
             }
         }
 

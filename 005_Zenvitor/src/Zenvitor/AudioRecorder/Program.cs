@@ -3,9 +3,9 @@
  * hidden in the tray; /unlimited: started by the vendor's bundle, which handles registration and
  * language), leaves at once when a copy is already running, then sets up the log, the settings and
  * the licence before anything reads them, DPI awareness before the first window, the language and
- * the processors, and runs the main window. After the window closes it releases what the
- * processors hold, saves the settings and ends the process, which also ends the download manager's
- * foreground thread.
+ * the processors (the download queue of the last session comes back paused), and runs the main
+ * window. After the window closes it releases what the processors hold, saves the download queue
+ * and the settings and ends the process.
  */
 using System;
 using System.IO;
@@ -16,6 +16,8 @@ using log4net.Layout;
 using Zenvitor.AudioRecorder.Processors;
 using Zenvitor.AudioRecorder.Recording;
 using Zenvitor.AudioRecorder.Utilities;
+
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Zenvitor.AudioRecorder.Tests")]
 
 namespace Zenvitor.AudioRecorder
 {
@@ -33,7 +35,7 @@ namespace Zenvitor.AudioRecorder
         /// </summary>
         public static string LogFile
         {
-            get { return Path.Combine(AppConfig.UserAppDataPath, @"log\AudioRecorder.log"); }
+            get { return Path.Combine(AppConfig.UserAppDataPath, "log", "AudioRecorder.log"); }
         }
 
         [STAThread]
@@ -57,6 +59,19 @@ namespace Zenvitor.AudioRecorder
                 return;
             }
 
+            Initialize();
+            Application.Run(AudioRecorderForm.Instance);
+            Uninitialize();
+            SingleInstance.ReleaseMutex();
+            Environment.Exit(0);
+        }
+
+        /// <summary>
+        /// Everything before the main window runs, on the thread that will run it: the log, the
+        /// settings and licence, DPI, the language and the processors.
+        /// </summary>
+        public static void Initialize()
+        {
             ConfigureLog();
             AppDomain.CurrentDomain.UnhandledException += (s, e) => log.Fatal("Unhandled exception.", e.ExceptionObject as Exception);
             log.InfoFormat("{0} {1} starting, settings {2}, registered {3}.", App.Name, App.Version, AppConfig.ConfigFile, RegisterMgr.IsRegistered);
@@ -66,21 +81,36 @@ namespace Zenvitor.AudioRecorder
             Application.SetCompatibleTextRenderingDefault(false);
             LanguageProcessor.Initilize();
             RecordEnv.InitRecorder();
+            // The start script names the video helper (the stand-in) when it runs with the stand-ins.
+            string videoHelper = Environment.GetEnvironmentVariable("ZENVITOR_VIDEO_HELPER");
+            if (!string.IsNullOrEmpty(videoHelper))
+            {
+                Zenvitor.MusicDownloader.Config.VideoHelperFile = videoHelper;
+            }
             PlayerProcessor.Initialize();
             PlayerProcessor.UIPlayExecuter = AudioRecorderForm.Instance;
             DownloadProcessor.Initialize();
+            // The queue of the last session comes back paused.
+            foreach (var track in IO.DownloadIO.LoadDwonloadingItems())
+            {
+                DownloadProcessor.AddToDownload(track, false);
+            }
             // The schedule's timer runs on this thread's message loop, so it starts here.
             ScheduleTaskProcessor.Initialize();
+        }
 
-            Application.Run(AudioRecorderForm.Instance);
-
+        /// <summary>
+        /// After the main window has closed: stops the downloads and the recorder and saves the
+        /// settings.
+        /// </summary>
+        public static void Uninitialize()
+        {
             DownloadProcessor.StopAllDownloading();
+            IO.DownloadIO.SaveDownloadingItems(DownloadProcessor.DownloadingList);
             RecordEnv.Uninitialize();
             AppConfig.SaveConfigs();
             log.Info("Exit.");
             log4net.LogManager.Shutdown();
-            SingleInstance.ReleaseMutex();
-            Environment.Exit(0);
         }
 
         /// <summary>

@@ -1,6 +1,5 @@
 using System;
-using System.Diagnostics;
-using System.IO;
+using System.Collections.Generic;
 using System.Linq;
 using System.Media;
 using Zenvitor.RecordAudio.Controller;
@@ -8,9 +7,10 @@ using Zenvitor.RecordAudio.Controller;
 namespace Zenvitor.RecordAudio
 {
     /// <summary>
-    /// Records one file at a time. Start reads Options; the recording is captured as WAV and, when
-    /// it stops, converted with ffmpeg to the format of Options.AudioFormat. Events are raised on
-    /// the calling thread, or on the capture thread when a StopAfter limit ends the recording.
+    /// Records one recording at a time. Start reads Options and opens the capture device of the
+    /// chosen input; RecFileWriter writes what it delivers into the output file(s), WAV directly,
+    /// other formats converted with ffmpeg as each file closes. Events are raised on the calling
+    /// thread, or on the capture thread when a StopAfter limit ends the recording.
     /// </summary>
     public static class Rec
     {
@@ -27,8 +27,8 @@ namespace Zenvitor.RecordAudio
         public static event onResumeEventHandler onResume;
 
         private static readonly object syncRoot = new object();
-        private static SilenceCapture capture;
-        private static RecOptions running;
+        private static CaptureDevice capture;
+        private static RecFileWriter writer;
 
         public static RecOptions Options { get; } = new RecOptions();
 
@@ -52,12 +52,13 @@ namespace Zenvitor.RecordAudio
         public static enumErrorCode Start()
         {
             enumErrorCode code = enumErrorCode.NoneError;
+            RecOptions running;
             lock (syncRoot)
             {
                 var o = Options;
                 string format = (o.AudioFormat ?? "").ToLower();
                 if (RecAudio.AudioDevices == null) code = enumErrorCode.NotInitialized;
-                else if (capture != null) code = enumErrorCode.Busy;
+                else if (capture != null || writer != null) code = enumErrorCode.Busy;
                 else if (string.IsNullOrEmpty(o.OutputFile)) code = enumErrorCode.InvalidOutput;
                 else if (!RecAudio.OutputFormats.Contains(format)) code = enumErrorCode.InvalidFormat;
                 else if ((o.AudioInput != enumAudioInput.Microphone && o.AudioSystemDevice == null)
@@ -69,25 +70,30 @@ namespace Zenvitor.RecordAudio
                 }
 
                 running = o.Copy();
-                string wav = format == "wav" ? o.OutputFile : Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".wav");
                 bool low = o.AudioQuality == enumAudioQuality.Low;
-                SilenceCapture c = null;
-                c = new SilenceCapture(wav, low ? 22050 : 44100, low ? 1 : 2,
-                    o.StopType == enumRecStopType.StopAfter ? o.StopForDuration : long.MaxValue, () => OnLimitReached(c));
+                var devices = new List<RecAudio.AudioDevice>();
+                if (o.AudioInput != enumAudioInput.Microphone) devices.Add(o.AudioSystemDevice);
+                if (o.AudioInput != enumAudioInput.SystemSound) devices.Add(o.AudioMicrophoneDevice);
+                RecFileWriter w = new RecFileWriter(running, low ? 22050 : 44100, low ? 1 : 2);
+                CaptureDevice c = null;
+                c = new CaptureDevice(devices.ToArray(), low ? 22050 : 44100, low ? 1 : 2, (data, count) => OnData(c, data, count));
                 try
                 {
+                    w.Open();
                     c.Start();
                 }
                 catch (Exception ex)
                 {
                     Logger.Log.e(ex);
+                    w.Close(true);
                     return enumErrorCode.DeviceFailed;
                 }
                 capture = c;
+                writer = w;
                 Status = enumRecState.Rec;
             }
 
-            Logger.Log.i("Rec started, " + running.OutputFile);
+            Logger.Log.i(string.Format("Rec started, {0}, input {1}, quality {2}.", running.OutputFile, running.AudioInput, running.AudioQuality));
             if (running.PlaySoundTip) SystemSounds.Beep.Play();
             onStart?.Invoke(running.OutputFile);
             return enumErrorCode.NoneError;
@@ -98,7 +104,7 @@ namespace Zenvitor.RecordAudio
         /// </summary>
         public static void Stop(bool deleteFile)
         {
-            SilenceCapture c;
+            CaptureDevice c;
             lock (syncRoot)
             {
                 c = capture;
@@ -113,8 +119,7 @@ namespace Zenvitor.RecordAudio
             lock (syncRoot)
             {
                 if (capture == null || Status != enumRecState.Rec) return;
-                capture.Pause();
-                duration = capture.Duration;
+                duration = writer.Duration;
                 Status = enumRecState.Paused;
             }
             onPaused?.Invoke(duration);
@@ -125,83 +130,54 @@ namespace Zenvitor.RecordAudio
             lock (syncRoot)
             {
                 if (capture == null || Status != enumRecState.Paused) return;
-                capture.Resume();
                 Status = enumRecState.Rec;
             }
             onResume?.Invoke();
         }
 
-        private static void OnLimitReached(SilenceCapture c)
+        /// <summary>
+        /// A block from the capture device: written unless paused; once the StopAfter limit is
+        /// reached the recording ends here, on the capture thread.
+        /// </summary>
+        private static void OnData(CaptureDevice c, byte[] data, int count)
         {
             lock (syncRoot)
             {
                 if (capture != c) return;
+                if (Status == enumRecState.Paused) return;
+                writer.Write(data, count);
+                if (!writer.LimitReached) return;
                 capture = null;
             }
             Finish(c, false, enumRecStopType.StopAfter);
         }
 
         /// <summary>
-        /// Completes the WAV, converts it to the output file and raises onStopped, or onError when
-        /// the conversion fails. A file shorter than the small-file limit is deleted.
+        /// Ends the capture, closes the last file (converting it) and raises onStopped with the
+        /// recorded milliseconds and the size of the files kept, or onError when writing or
+        /// converting failed.
         /// </summary>
-        private static void Finish(SilenceCapture c, bool deleteFile, enumRecStopType stopType)
+        private static void Finish(CaptureDevice c, bool deleteFile, enumRecStopType stopType)
         {
             c.Stop();
-            long duration = c.Duration;
-            string output = running.OutputFile;
-            string error = null;
-            if (c.File != output)
+            RecFileWriter w;
+            lock (syncRoot)
             {
-                if (!deleteFile) error = Encode(c.File, output, running.AudioQuality);
-                File.Delete(c.File);
+                w = writer;
+                w.Close(deleteFile);
+                writer = null;
+                Status = w.Error == null ? enumRecState.Stopped : enumRecState.Error;
             }
-            bool small = running.AudioEnableDeleteSmallFile && duration < running.AudioDeleteSamllFileSeconds * 1000L;
-            if (error == null && (deleteFile || small) && File.Exists(output))
-            {
-                File.Delete(output);
-                deleteFile = true;
-            }
-            long size = File.Exists(output) ? new FileInfo(output).Length : 0;
-            Status = error == null ? enumRecState.Stopped : enumRecState.Error;
-            Logger.Log.i(string.Format("Rec stopped, {0}, {1} ms, {2} bytes, deleted {3}.", output, duration, size, deleteFile));
+            string output = w.Files[w.Files.Count - 1];
+            Logger.Log.i(string.Format("Rec stopped, {0} file(s), last {1}, {2} ms, {3} bytes, deleted {4}.", w.Files.Count, output, w.Duration, w.Size, w.LastFileDeleted));
 
-            if (error != null)
+            if (w.Error != null)
             {
-                Logger.Log.e(error);
-                onError?.Invoke(enumErrorCode.DeviceFailed, error);
+                Logger.Log.e(w.Error);
+                onError?.Invoke(enumErrorCode.DeviceFailed, w.Error);
                 return;
             }
-            onStopped?.Invoke(stopType, output, deleteFile, duration, size);
-        }
-
-        /// <summary>
-        /// Converts the WAV with ffmpeg; the output format follows the file extension. Returns null
-        /// on success, else the error.
-        /// </summary>
-        private static string Encode(string wav, string output, enumAudioQuality quality)
-        {
-            int kbps = quality == enumAudioQuality.High ? 256 : quality == enumAudioQuality.Low ? 64 : 128;
-            var info = new ProcessStartInfo(Config.ffmpegName,
-                string.Format("-y -loglevel error -i \"{0}\" -b:a {1}k \"{2}\"", wav, kbps, output))
-            {
-                UseShellExecute = false,
-                CreateNoWindow = true,
-                RedirectStandardError = true
-            };
-            try
-            {
-                using (Process p = Process.Start(info))
-                {
-                    string err = p.StandardError.ReadToEnd();
-                    p.WaitForExit();
-                    return p.ExitCode == 0 && File.Exists(output) ? null : "ffmpeg failed: " + err.Trim();
-                }
-            }
-            catch (Exception ex)
-            {
-                return "ffmpeg failed: " + ex.Message;
-            }
+            onStopped?.Invoke(stopType, output, w.LastFileDeleted, w.Duration, w.Size);
         }
     }
 }

@@ -1,6 +1,6 @@
 /*
  * Speaks the text with the local voice, the espeak-ng speech synthesizer, into a WAV file, and
- * converts that with ffmpeg when OutputFileName asks for another format (MP3 when it names none).
+ * converts that with ffmpeg when OutputFileName asks for another format (WAV when it names none).
  */
 using System;
 using System.Diagnostics;
@@ -41,7 +41,7 @@ namespace Zenvitor.AudioRecorder.AudioText
         {
             vipCheck = true;
             string ext = Path.GetExtension(OutputFileName);
-            string output = CommUtilities.Utils.GetNoDuplicateName(Path.Combine(OutputDir, string.IsNullOrEmpty(ext) ? OutputFileName + ".mp3" : OutputFileName));
+            string output = CommUtilities.Utils.GetNoDuplicateName(Path.Combine(OutputDir, string.IsNullOrEmpty(ext) ? OutputFileName + ".wav" : OutputFileName));
             bool isWav = Path.GetExtension(output).Equals(".wav", StringComparison.OrdinalIgnoreCase);
             string wav = isWav ? output : Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".wav");
             try
@@ -63,6 +63,8 @@ namespace Zenvitor.AudioRecorder.AudioText
             {
                 if (!isWav) File.Delete(wav);
             }
+            // A stopped or failed conversion leaves no part of the file behind.
+            if (File.Exists(output)) File.Delete(output);
             return null;
         }
 

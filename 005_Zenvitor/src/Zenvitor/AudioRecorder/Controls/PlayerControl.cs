@@ -1,10 +1,14 @@
 /*
  * The player bar under every page but the record page. Play pauses or resumes the shared Player,
- * or, when nothing is current, plays the last item again (PlayerProcessor.PlayLast) or else a file
- * the user picks (PlayerProcessor.BrowseFile, Play). Stop goes through PlayerProcessor.Stop. The
- * bar shows the current item's name and the position and duration the Player reports. Previous
- * and next stay disabled until there is a play list to walk. The play-mode button opens the main
- * window's play-mode popup, placed by PlayModeButtonBounds in that window's client coordinates.
+ * or, when nothing is current, plays the last item again (PlayerProcessor.PlayLast), the current
+ * item of the page's list (PlayerProcessor.PlayItemHolder) or else a file the user picks
+ * (PlayerProcessor.BrowseFile, Play); Browse always picks a file. Stop goes through
+ * PlayerProcessor.Stop. Previous and next play the neighbours the list holder names. The bar shows
+ * the current item's name, the position and duration the Player reports (or the Player's error)
+ * and a position bar: hovering it shows the time there in a PlayingProcessTip, a click seeks. The
+ * volume button opens a VerticalVolumeTip that sets Player.Volume and Player.Mute. The play-mode
+ * button opens the main window's play-mode popup, placed by PlayModeButtonBounds in that window's
+ * client coordinates.
  */
 using System;
 using System.Drawing;
@@ -12,6 +16,7 @@ using System.Windows.Forms;
 using log4net;
 using Zenvitor.AudioPlayer;
 using Zenvitor.AudioRecorder.Data;
+using Zenvitor.AudioRecorder.Forms;
 using Zenvitor.AudioRecorder.Processors;
 using Zenvitor.AudioRecorder.Resource;
 using Zenvitor.CommUtilities;
@@ -29,6 +34,11 @@ namespace Zenvitor.AudioRecorder.Controls
         private Label lblName;
         private Label lblTime;
         private RoundButton2 btnPlayMode;
+        private RoundButton2 btnBrowse;
+        private RoundButton2 btnVolume;
+        private CustomProgressBar barPosition;
+        private VerticalVolumeTip volumeTip;
+        private PlayingProcessTip processTip;
 
         public PlayerControl()
         {
@@ -76,16 +86,110 @@ namespace Zenvitor.AudioRecorder.Controls
                     {
                         PlayerProcessor.PlayLast();
                     }
+                    else if (PlayerProcessor.PlayItemHolder != null && PlayerProcessor.PlayItemHolder.CurrentPlayItem != null)
+                    {
+                        PlayerProcessor.Play(PlayerProcessor.PlayItemHolder.CurrentPlayItem);
+                    }
                     else
                     {
-                        var files = PlayerProcessor.BrowseFile();
-                        if (files.Count > 0)
-                        {
-                            PlayerProcessor.Play(new Track(files[0]));
-                        }
+                        btnBrowse_Click(sender, e);
                     }
                     break;
             }
+        }
+
+        private void btnBrowse_Click(object sender, EventArgs e)
+        {
+            var files = PlayerProcessor.BrowseFile();
+            if (files.Count > 0)
+            {
+                // A file from the dialog belongs to no list.
+                PlayerProcessor.PlayItemHolder = null;
+                PlayerProcessor.Play(new Track(files[0]));
+            }
+        }
+
+        private void btnPrevious_Click(object sender, EventArgs e)
+        {
+            if (PlayerProcessor.PlayItemHolder != null)
+            {
+                PlayerProcessor.Play(PlayerProcessor.PlayItemHolder.PreviousPlayItem);
+            }
+        }
+
+        private void btnNext_Click(object sender, EventArgs e)
+        {
+            if (PlayerProcessor.PlayItemHolder != null)
+            {
+                PlayerProcessor.Play(PlayerProcessor.PlayItemHolder.NextPlayItem);
+            }
+        }
+
+        /// <summary>
+        /// The tip is made once and stands above the button; it hides itself when it loses
+        /// activation, or on a second click.
+        /// </summary>
+        private void btnVolume_Click(object sender, EventArgs e)
+        {
+            if (this.volumeTip == null)
+            {
+                this.volumeTip = new VerticalVolumeTip();
+                this.volumeTip.VolumeValue = Player.Volume;
+                this.volumeTip.Muted = Player.Mute;
+                this.volumeTip.VolumeValueChanged += (s, a) => Player.Volume = this.volumeTip.VolumeValue;
+                this.volumeTip.VolumeMutedChanged += (s, a) => Player.Mute = this.volumeTip.Muted;
+            }
+            else if (this.volumeTip.Visible)
+            {
+                this.volumeTip.Hide();
+                return;
+            }
+            this.volumeTip.Owner = FindForm();
+            this.volumeTip.Show();
+            this.volumeTip.SetLocation(this.btnVolume.PointToScreen(new Point(this.btnVolume.Width / 2, 0)));
+            // Raised over its frame, whose middle is not see-through where layered windows aren't.
+            this.volumeTip.BringToFront();
+            this.volumeTip.Activate();
+        }
+
+        /// <summary>
+        /// The time under the mouse, from the duration the Player reports.
+        /// </summary>
+        private long PositionAt(int x)
+        {
+            return (long)(Player.Duration * Math.Max(0, Math.Min(x, this.barPosition.Width)) / Math.Max(1, this.barPosition.Width));
+        }
+
+        private void barPosition_MouseMove(object sender, MouseEventArgs e)
+        {
+            if (Player.Duration <= 0)
+            {
+                return;
+            }
+            if (this.processTip == null)
+            {
+                this.processTip = new PlayingProcessTip();
+                this.processTip.Owner = FindForm();
+            }
+            if (!this.processTip.Visible)
+            {
+                this.processTip.Show();
+            }
+            this.processTip.SetProcessText(TimeProcessor.SecondToFormattedTimeNoDay(PositionAt(e.X)));
+            this.processTip.SetLocation(this.barPosition.PointToScreen(new Point(e.X, 0)));
+        }
+
+        private void barPosition_MouseLeave(object sender, EventArgs e)
+        {
+            if (this.processTip != null)
+            {
+                this.processTip.Hide();
+            }
+        }
+
+        private void barPosition_MouseClick(object sender, MouseEventArgs e)
+        {
+            Player.Seek((int)PositionAt(e.X));
         }
 
         private void btnStop_Click(object sender, EventArgs e)
@@ -115,6 +219,7 @@ namespace Zenvitor.AudioRecorder.Controls
                 this.lblTime.Text = string.Format("{0} / {1}",
                     TimeProcessor.SecondToFormattedTimeNoDay((long)currentPosition),
                     TimeProcessor.SecondToFormattedTimeNoDay((long)totalDuration));
+                this.barPosition.Value = totalDuration > 0 ? (int)(currentPosition * 100 / totalDuration) : 0;
             });
         }
 
@@ -157,7 +262,23 @@ namespace Zenvitor.AudioRecorder.Controls
             if (Player.Status == enumPlayerState.STATE_STOPPED || Player.Status == enumPlayerState.STATE_NONE)
             {
                 this.lblTime.Text = string.Format("{0} / {0}", TimeProcessor.SecondToFormattedTimeNoDay(0));
+                this.barPosition.Value = 0;
             }
+            else if (Player.Status == enumPlayerState.STATE_ERROR)
+            {
+                this.lblTime.Text = string.Format("{0}: {1}", Lang.Get("Error"), Player.GetError());
+            }
+            UpdateListButtons();
+        }
+
+        /// <summary>
+        /// Previous and next are enabled while the list holder has an item there.
+        /// </summary>
+        private void UpdateListButtons()
+        {
+            IPlayItemHolder holder = PlayerProcessor.PlayItemHolder;
+            this.btnPrevious.Enabled = holder != null && holder.PreviousPlayItem != null;
+            this.btnNext.Enabled = holder != null && holder.NextPlayItem != null;
         }
 
         private void UpdatePlayingItem()
@@ -178,6 +299,7 @@ namespace Zenvitor.AudioRecorder.Controls
             {
                 this.lblName.Text = "";
             }
+            UpdateListButtons();
         }
 
         private void OnLanguageChanged()
@@ -186,6 +308,8 @@ namespace Zenvitor.AudioRecorder.Controls
             this.btnStop.CustomText = Lang.Get("Stop");
             this.btnNext.CustomText = Lang.Get("Next");
             this.btnPlayMode.CustomText = Lang.Get("PlayMode");
+            this.btnBrowse.CustomText = Lang.Get("Browse");
+            this.btnVolume.CustomText = Lang.Get("Volume");
             UpdatePlayState();
         }
 
@@ -194,7 +318,7 @@ namespace Zenvitor.AudioRecorder.Controls
             this.btnPrevious.SetImage(ResMgr.Table.PlayerLastNormal, ResMgr.Table.PlayerLastHover);
             this.btnStop.SetImage(ResMgr.Table.PlayerStopNormal, ResMgr.Table.PlayerStopHover);
             this.btnNext.SetImage(ResMgr.Table.PlayerNextNormal, ResMgr.Table.PlayerNextHover);
-            foreach (RoundButton2 button in new RoundButton2[] { this.btnPrevious, this.btnPlay, this.btnStop, this.btnNext, this.btnPlayMode })
+            foreach (RoundButton2 button in new RoundButton2[] { this.btnPrevious, this.btnPlay, this.btnStop, this.btnNext, this.btnBrowse, this.btnVolume, this.btnPlayMode })
             {
                 button.Height = DpiProcessor.GetScaledValue(30, ScaleXY.Y);
                 button.MinWidth = DpiProcessor.GetScaledValue(80, ScaleXY.X);
@@ -206,8 +330,8 @@ namespace Zenvitor.AudioRecorder.Controls
         }
 
         /// <summary>
-        /// Buttons from the left, centred vertically; the name and the time stacked after them; the
-        /// play-mode button at the right edge.
+        /// Buttons from the left, centred vertically; the name, the time and the position bar stacked
+        /// after them; the volume and play-mode buttons at the right edge.
         /// </summary>
         protected override void OnLayout(LayoutEventArgs e)
         {
@@ -224,10 +348,14 @@ namespace Zenvitor.AudioRecorder.Controls
                 left += button.Width + space;
             }
             this.btnPlayMode.Location = new Point(ClientSize.Width - this.btnPlayMode.Width - DpiProcessor.GetScaledValue(24, ScaleXY.X), (ClientSize.Height - this.btnPlayMode.Height) / 2);
-            int width = Math.Max(0, this.btnPlayMode.Left - space - left);
-            int top = (ClientSize.Height - this.lblName.PreferredHeight - this.lblTime.PreferredHeight) / 2;
+            this.btnVolume.Location = new Point(this.btnPlayMode.Left - space - this.btnVolume.Width, this.btnPlayMode.Top);
+            this.btnBrowse.Location = new Point(this.btnVolume.Left - space - this.btnBrowse.Width, this.btnPlayMode.Top);
+            int width = Math.Max(0, this.btnBrowse.Left - space * 2 - left);
+            int barHeight = DpiProcessor.GetScaledValue(6, ScaleXY.Y);
+            int top = (ClientSize.Height - this.lblName.PreferredHeight - this.lblTime.PreferredHeight - barHeight) / 2;
             this.lblName.SetBounds(left + space, top, width, this.lblName.PreferredHeight);
             this.lblTime.SetBounds(left + space, this.lblName.Bottom, width, this.lblTime.PreferredHeight);
+            this.barPosition.SetBounds(left + space, this.lblTime.Bottom, width, barHeight);
         }
 
         #endregion
@@ -243,10 +371,15 @@ namespace Zenvitor.AudioRecorder.Controls
             this.lblName = new Label();
             this.lblTime = new Label();
             this.btnPlayMode = new RoundButton2();
+            this.btnBrowse = new RoundButton2();
+            this.btnVolume = new RoundButton2();
+            this.barPosition = new CustomProgressBar();
             this.SuspendLayout();
 
             this.btnPrevious.Enabled = false;
+            this.btnPrevious.Cursor = Cursors.Hand;
             this.btnPrevious.Name = "btnPrevious";
+            this.btnPrevious.Click += new EventHandler(this.btnPrevious_Click);
             this.btnPlay.ColorStyle = RoundButton2.ColorStyles.Blue;
             this.btnPlay.Solid = true;
 
@@ -259,7 +392,23 @@ namespace Zenvitor.AudioRecorder.Controls
             this.btnStop.Click += new EventHandler(this.btnStop_Click);
 
             this.btnNext.Enabled = false;
+            this.btnNext.Cursor = Cursors.Hand;
             this.btnNext.Name = "btnNext";
+            this.btnNext.Click += new EventHandler(this.btnNext_Click);
+
+            this.btnBrowse.Cursor = Cursors.Hand;
+            this.btnBrowse.Name = "btnBrowse";
+            this.btnBrowse.Click += new EventHandler(this.btnBrowse_Click);
+
+            this.btnVolume.Cursor = Cursors.Hand;
+            this.btnVolume.Name = "btnVolume";
+            this.btnVolume.Click += new EventHandler(this.btnVolume_Click);
+
+            this.barPosition.Cursor = Cursors.Hand;
+            this.barPosition.Name = "barPosition";
+            this.barPosition.MouseMove += new MouseEventHandler(this.barPosition_MouseMove);
+            this.barPosition.MouseLeave += new EventHandler(this.barPosition_MouseLeave);
+            this.barPosition.MouseClick += new MouseEventHandler(this.barPosition_MouseClick);
 
             this.lblName.AutoEllipsis = true;
             this.lblName.Name = "lblName";
@@ -276,6 +425,9 @@ namespace Zenvitor.AudioRecorder.Controls
             this.Controls.Add(this.lblName);
             this.Controls.Add(this.lblTime);
             this.Controls.Add(this.btnPlayMode);
+            this.Controls.Add(this.btnBrowse);
+            this.Controls.Add(this.btnVolume);
+            this.Controls.Add(this.barPosition);
             this.Name = "PlayerControl";
             this.ResumeLayout(false);
         }
@@ -288,6 +440,14 @@ namespace Zenvitor.AudioRecorder.Controls
                 PlayerProcessor.PlayingItemChanged -= OnPlayingItemChanged;
                 Player.onPlayStateChanged -= OnPlayStateChanged;
                 Player.onPlayPositionChanged -= OnPlayPositionChanged;
+                if (this.volumeTip != null)
+                {
+                    this.volumeTip.Dispose();
+                }
+                if (this.processTip != null)
+                {
+                    this.processTip.Dispose();
+                }
             }
             base.Dispose(disposing);
         }

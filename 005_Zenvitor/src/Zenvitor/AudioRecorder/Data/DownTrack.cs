@@ -235,7 +235,8 @@ namespace Zenvitor.AudioRecorder.Data
             this.ID3Artist = item.ArtistName;
             this.ID3Album = item.AlbumName;
             this.ID3Title = item.TrackName;
-            this.Duration = item.Duration;
+            // TrackItem.Duration is in seconds.
+            this.Duration = item.Duration * 1000;
             this.DownloadState = enumDownloadState.STATE_PAUSED;
             this.DownloadQuality = GetDownloadQuality();
             this.DownloadFormat = GetDownloadFormat();
@@ -273,7 +274,7 @@ namespace Zenvitor.AudioRecorder.Data
             this.TrackItem.ArtistName = dti.ID3Artist;
             this.TrackItem.TrackName = dti.ID3Title;
             this.TrackItem.AlbumName = dti.ID3Album;
-            this.TrackItem.Duration = dti.TrackInfoDuration;
+            this.TrackItem.Duration = dti.TrackInfoDuration / 1000;
             this.SetUrl(dti.Url);
         }
 
@@ -290,7 +291,7 @@ namespace Zenvitor.AudioRecorder.Data
             }
 
             this.Url = url;
-            this.downloader = new Downloader(this.Url, this.ID3Title, this.ID3Artist, this.ID3Album, this.ImageUrl);
+            this.downloader = new Downloader(this.Url, this.ID3Title, this.ID3Artist, this.ID3Album, this.ImageUrl, this.FullPath);
             this.downloader.OutputFormat = this.DownloadFormat;
             this.downloader.OutputQuality = this.DownloadQuality;
             this.downloader.onDownloadProgressChanged += onDownloadProgressChanged;
@@ -319,14 +320,14 @@ namespace Zenvitor.AudioRecorder.Data
         }
 
         /// <summary>
-        /// Pauses only while Downloading or Converting, but always clears WaittingStart, even when
+        /// Pauses only while Connecting, Downloading or Converting, but always clears WaittingStart, even when
         /// there is no Downloader.
         /// </summary>
         public void StopDownload()
         {
             if (downloader != null)
             {
-                if (downloader.State == enumDownloadState.STATE_DOWNLOADING || downloader.State == enumDownloadState.STATE_PROCESSING)
+                if (downloader.State == enumDownloadState.STATE_CONNECTION || downloader.State == enumDownloadState.STATE_DOWNLOADING || downloader.State == enumDownloadState.STATE_PROCESSING)
                 {
                     try
                     {

@@ -763,6 +763,13 @@ namespace Zenvitor.AudioRecorder.Forms
                         this.SetTitle(string.Format("{0} {1}", Lang.Get("EditorTitle"), this.FileObj != null ? " -" + this.FileObj.FileName : ""));
                         this.NotifyFileExported();
                         break;
+                    case enumEditorState.Failed:
+                        // The error stays in the status; a sound still held stays usable and
+                        // another file can be loaded.
+                        this.lblStatusProcess.Visible = false;
+                        this.EnableItemsWhenFileLoaded(e.IsExportAvailable);
+                        this.btnLoadFile.Enabled = true;
+                        break;
                     default:
                         // Every state without its own case hides the percent label, including
                         // IDLE, EDITING and the error state.

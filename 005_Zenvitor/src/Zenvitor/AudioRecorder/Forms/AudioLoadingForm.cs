@@ -180,8 +180,8 @@ namespace Zenvitor.AudioRecorder.Forms
 
             SafeCallback callback = delegate
             {
-                // Both end states close a modal form by setting DialogResult to OK.
-                if (e.State == enumEditorState.Idle || e.State == enumEditorState.Loaded)
+                // The end states close a modal form by setting DialogResult to OK.
+                if (e.State == enumEditorState.Idle || e.State == enumEditorState.Loaded || e.State == enumEditorState.Failed)
                 {
                     this.DialogResult = System.Windows.Forms.DialogResult.OK;
                 }

@@ -111,7 +111,7 @@ namespace Zenvitor.AudioRecorder.Forms
             {
                 // The path is the per-user application data folder plus log\AudioRecorder.log. If
                 // the file does not exist, the click does nothing and nothing is logged.
-                string logFile = Path.Combine(AppConfig.UserAppDataPath, @"log\AudioRecorder.log");
+                string logFile = Program.LogFile;
                 if (File.Exists(logFile))
                 {
                     FileManager.OpenUrl(logFile);
@@ -155,7 +155,7 @@ namespace Zenvitor.AudioRecorder.Forms
                 // All attachments share one try block. If, for example, the third AddLogFile
                 // throws, the eight calls after it are skipped and the error is logged, but the
                 // request still starts with the logs already added.
-                string logFile = Path.Combine(AppConfig.UserAppDataPath, @"log\AudioRecorder.log");
+                string logFile = Program.LogFile;
                 f.AddLogFile(logFile);
                 f.AddLogFile(Zenvitor.AudioConverter.Config.LogFile);
                 f.AddLogFile(Zenvitor.AudioEditor.Config.LogFile);

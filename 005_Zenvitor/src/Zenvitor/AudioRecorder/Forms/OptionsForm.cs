@@ -1,7 +1,8 @@
 /*
  * The settings dialog: a General tab (update check at start, exit confirmation, close to tray, run
- * at Windows start, the record hotkeys, which apply from the next start) and a Record tab (output
- * folder, format, quality and the recorder options), each control loaded from AppConfig. OK writes
+ * at Windows start, the record hotkeys, which the main window registers again when they change) and
+ * a Record tab (output folder, format, quality, input, the recorder options and the download
+ * folder), each control loaded from AppConfig. OK writes
  * them back, sets the Windows start entry through AutoRunProcessor and saves the settings; Cancel
  * leaves everything as it was. ShowForm opens one dialog at a time on the asked tab.
  * LoadItemsWithFix fills a combo box from a list and returns the stored value corrected to an entry
@@ -42,6 +43,8 @@ namespace Zenvitor.AudioRecorder.Forms
         private TextBox txtRecOutputDir;
         private ComboBox cboRecFormat;
         private ComboBox cboRecQuality;
+        private ComboBox cboRecInput;
+        private TextBox txtDownOutputDir;
         private CheckBox chkRecAutoOutputFile;
         private CheckBox chkRecBeepOnStart;
         private CheckBox chkRecSkipSilence;
@@ -56,6 +59,7 @@ namespace Zenvitor.AudioRecorder.Forms
 
         private string[] recFormats;
         private string[] recQualities;
+        private string[] recInputs;
 
         /// <summary>
         /// Opens the dialog on the given tab, modal to owner when owner is shown, else centred on
@@ -167,6 +171,9 @@ namespace Zenvitor.AudioRecorder.Forms
             LoadItemsWithFix<string>(ref cboRecFormat, recFormats, AppConfig.RecAudioFormat, "MP3", null, true);
             recQualities = RecordEnv.AudioQualities;
             LoadItemsWithFix<string>(ref cboRecQuality, recQualities, AppConfig.RecAudioQuality, RecordEnv.UsingAudioQuality.ToString(), null, true);
+            recInputs = RecordEnv.AudioInputs;
+            LoadItemsWithFix<string>(ref cboRecInput, recInputs, RecordEnv.UsingAudioInput.ToString(), "", null, true);
+            txtDownOutputDir.Text = AppConfig.DownOutputDir;
             chkRecAutoOutputFile.Checked = AppConfig.RecAutoOutputFile;
             chkRecBeepOnStart.Checked = AppConfig.RecBeepOnStart;
             chkRecSkipSilence.Checked = AppConfig.RecSkipSilence;
@@ -184,17 +191,34 @@ namespace Zenvitor.AudioRecorder.Forms
         }
 
         /// <summary>
-        /// A missing output folder keeps the dialog open on the Record tab; nothing is stored then.
+        /// A missing output folder keeps the dialog open on the Record tab, a hotkey that can't be
+        /// parsed on the General tab; nothing is stored then. Hotkeys that the main window fails to
+        /// register with the new settings are reported as HotkeyProcessor names them.
         /// </summary>
         private void btnOK_Click(object sender, EventArgs e)
         {
             string outputDir = txtRecOutputDir.Text.Trim();
-            if (!Directory.Exists(outputDir))
+            string downOutputDir = txtDownOutputDir.Text.Trim();
+            foreach (string dir in new[] { outputDir, downOutputDir })
             {
-                tabs.SelectedIndex = (int)ShowTab.Record;
-                MessageBoxForm.Show(this, string.Format("{0}\n{1}", Lang.Get("OutputDirNotExists"), outputDir), Lang.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
-                return;
+                if (!Directory.Exists(dir))
+                {
+                    tabs.SelectedIndex = (int)ShowTab.Record;
+                    MessageBoxForm.Show(this, string.Format("{0}\n{1}", Lang.Get("OutputDirNotExists"), dir), Lang.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    return;
+                }
             }
+            foreach (TextBox hotkey in new[] { txtHotkeyStart, txtHotkeyStop, txtHotkeyPause })
+            {
+                string key = hotkey.Text.Trim();
+                if (key != "" && key != "None" && HotkeyProcessor.GetHotkeyFromString(key) == Keys.None)
+                {
+                    tabs.SelectedIndex = (int)ShowTab.General;
+                    MessageBoxForm.Show(this, string.Format("{0}\n{1}", Lang.Get("HotkeyInvalid"), key), Lang.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    return;
+                }
+            }
+            string oldHotkeys = AppConfig.RecHotkeyStart + AppConfig.RecHotkeyStop + AppConfig.RecHotkeyPause;
 
             AppConfig.AppCheckUdpateStartup = chkCheckUpdate.Checked;
             AppConfig.AppExitConfirm = chkExitConfirm.Checked;
@@ -206,6 +230,7 @@ namespace Zenvitor.AudioRecorder.Forms
             AppConfig.RecHotkeyStart = txtHotkeyStart.Text.Trim();
             AppConfig.RecHotkeyStop = txtHotkeyStop.Text.Trim();
             AppConfig.RecHotkeyPause = txtHotkeyPause.Text.Trim();
+            bool hotkeysChanged = oldHotkeys != AppConfig.RecHotkeyStart + AppConfig.RecHotkeyStop + AppConfig.RecHotkeyPause;
 
             AppConfig.RecOutputDir = outputDir;
             if (cboRecFormat.SelectedIndex >= 0 && cboRecFormat.SelectedIndex < recFormats.Length)
@@ -216,6 +241,10 @@ namespace Zenvitor.AudioRecorder.Forms
             {
                 AppConfig.RecAudioQuality = recQualities[cboRecQuality.SelectedIndex];
             }
+            if (cboRecInput.SelectedIndex >= 0 && cboRecInput.SelectedIndex < recInputs.Length)
+            {
+                AppConfig.RecAudioInput = recInputs[cboRecInput.SelectedIndex];
+            }
             AppConfig.RecAutoOutputFile = chkRecAutoOutputFile.Checked;
             AppConfig.RecBeepOnStart = chkRecBeepOnStart.Checked;
             AppConfig.RecSkipSilence = chkRecSkipSilence.Checked;
@@ -225,7 +254,13 @@ namespace Zenvitor.AudioRecorder.Forms
             AppConfig.RecAutoSplitSilence = (int)nudRecSplitSilence.Value;
             AppConfig.RecDeleteSmallFile = chkRecDeleteSmallFile.Checked;
             AppConfig.RecDeleteSmallFileSeconds = (int)nudRecDeleteSmallFile.Value;
+            AppConfig.DownOutputDir = downOutputDir;
             AppConfig.SaveConfigs();
+
+            if (hotkeysChanged && HotkeyProcessor.GetFailedKeyNames() != "")
+            {
+                MessageBoxForm.Show(this, string.Format("{0}\n{1}", Lang.Get("HotkeyRegisterFailed"), HotkeyProcessor.GetFailedKeyNames()), Lang.Get("Error"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            }
 
             DialogResult = DialogResult.OK;
         }
@@ -237,17 +272,27 @@ namespace Zenvitor.AudioRecorder.Forms
 
         private void btnBrowse_Click(object sender, EventArgs e)
         {
+            BrowseFolder(txtRecOutputDir);
+        }
+
+        private void btnDownBrowse_Click(object sender, EventArgs e)
+        {
+            BrowseFolder(txtDownOutputDir);
+        }
+
+        private void BrowseFolder(TextBox box)
+        {
             using (FolderBrowserDialog dialog = new FolderBrowserDialog())
             {
                 dialog.Description = Lang.Get("SelectFolder");
                 dialog.ShowNewFolderButton = true;
-                if (Directory.Exists(txtRecOutputDir.Text))
+                if (Directory.Exists(box.Text))
                 {
-                    dialog.SelectedPath = txtRecOutputDir.Text;
+                    dialog.SelectedPath = box.Text;
                 }
                 if (dialog.ShowDialog(this) == DialogResult.OK && !string.IsNullOrEmpty(dialog.SelectedPath))
                 {
-                    txtRecOutputDir.Text = dialog.SelectedPath;
+                    box.Text = dialog.SelectedPath;
                 }
             }
         }
@@ -292,6 +337,10 @@ namespace Zenvitor.AudioRecorder.Forms
             btnBrowse.Click += new EventHandler(this.btnBrowse_Click);
             this.cboRecFormat = new ComboBox() { Name = "cboRecFormat", DropDownStyle = ComboBoxStyle.DropDownList };
             this.cboRecQuality = new ComboBox() { Name = "cboRecQuality", DropDownStyle = ComboBoxStyle.DropDownList };
+            this.cboRecInput = new ComboBox() { Name = "cboRecInput", DropDownStyle = ComboBoxStyle.DropDownList };
+            this.txtDownOutputDir = new TextBox() { Name = "txtDownOutputDir", Width = DpiProcessor.GetScaledValue(300, ScaleXY.X) };
+            var btnDownBrowse = new Button() { Name = "btnDownBrowse", AutoSize = true, Text = Lang.Get("ChooseFolder") };
+            btnDownBrowse.Click += new EventHandler(this.btnDownBrowse_Click);
             this.chkRecAutoOutputFile = NewCheckBox("chkRecAutoOutputFile");
             this.chkRecBeepOnStart = NewCheckBox("chkRecBeepOnStart");
             this.chkRecSkipSilence = NewCheckBox("chkRecSkipSilence");
@@ -313,10 +362,13 @@ namespace Zenvitor.AudioRecorder.Forms
                 NewRow(this.txtRecOutputDir, btnBrowse),
                 NewRow(new Label() { AutoSize = true, Text = Lang.Get("Format") }, this.cboRecFormat,
                        new Label() { AutoSize = true, Text = Lang.Get("AudioQuality") }, this.cboRecQuality),
+                NewRow(new Label() { AutoSize = true, Text = Lang.Get("Input") }, this.cboRecInput),
                 this.chkRecAutoOutputFile, this.chkRecBeepOnStart, this.chkRecSkipSilence,
                 NewRow(this.chkRecSplitByInterval, this.nudRecSplitInterval),
                 NewRow(this.chkRecSplitBySilence, this.nudRecSplitSilence),
-                NewRow(this.chkRecDeleteSmallFile, this.nudRecDeleteSmallFile)));
+                NewRow(this.chkRecDeleteSmallFile, this.nudRecDeleteSmallFile),
+                new Label() { AutoSize = true, Text = Lang.Get("DownloadOutputDirectory") },
+                NewRow(this.txtDownOutputDir, btnDownBrowse)));
 
             this.btnOK = new RoundButton2() { Name = "btnOK", AutoWidth = false, Size = DpiProcessor.GetScaledSize(112, 28) };
             this.btnOK.ColorStyle = RoundButton2.ColorStyles.Blue;

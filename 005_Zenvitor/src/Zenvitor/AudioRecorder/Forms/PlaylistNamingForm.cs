@@ -49,12 +49,18 @@ namespace Zenvitor.AudioRecorder.Forms
 
         private void txtName_TextChanged(object sender, EventArgs e)
         {
-            // Only an empty box disables OK, so a name of spaces is still accepted.
+            // Only an empty box disables OK; a name of spaces gets a message on OK.
             this.btnOK.Enabled = !string.IsNullOrEmpty(this.txtName.Text);
         }
 
         private void btnOK_Click(object sender, EventArgs e)
         {
+            // A name of spaces would name the library's recorded playlist, so it is refused here.
+            if (string.IsNullOrWhiteSpace(this.txtName.Text))
+            {
+                MessageBoxForm.Show(this, CommUtilities.Lang.Get("PlaylistNameEmpty"), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return;
+            }
             this.NameText = this.txtName.Text;
             // Setting DialogResult closes the modal dialog.
             this.DialogResult = DialogResult.OK;

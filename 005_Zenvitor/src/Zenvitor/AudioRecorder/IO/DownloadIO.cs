@@ -150,6 +150,7 @@ namespace Zenvitor.AudioRecorder.IO
             sb.Append("</Zenvitor>");
 
             // save completed items
+            Directory.CreateDirectory(Path.GetDirectoryName(xmlFilePath));
             File.WriteAllText(xmlFilePath, sb.ToString(), Encoding.UTF8);
         }
 
@@ -230,6 +231,9 @@ namespace Zenvitor.AudioRecorder.IO
                 DownloadTaskInfo info = new DownloadTaskInfo();
                 info.ID3Artist = item.ID3Artist;
                 info.ID3Title = item.ID3Title;
+                info.ID3Album = item.ID3Album;
+                info.ID3CoverUrl = item.ImageUrl;
+                info.Format = item.DownloadFormat;
                 info.TrackInfoDuration = (int)item.Duration;
                 info.Url = item.Url;
                 info.Size = item.Size;
@@ -288,7 +292,7 @@ namespace Zenvitor.AudioRecorder.IO
 
         private static string GetCompletedXmlFilePath()
         {
-            return Path.Combine(Directory.GetParent(Application.UserAppDataPath).FullName, "data\\list-downloaded.xml");
+            return Path.Combine(Directory.GetParent(Application.UserAppDataPath).FullName, "data", "list-downloaded.xml");
         }
     }
 }

@@ -59,7 +59,7 @@ namespace Zenvitor.AudioRecorder.Processors
         {
             try
             {
-                RegistryKey rkeyApp = Registry.CurrentUser.OpenSubKey(RUN_SUBKEY, true);
+                RegistryKey rkeyApp = Registry.CurrentUser.CreateSubKey(RUN_SUBKEY);
                 // Overwrites any existing value, so enabling again rewrites the path of the
                 // running executable.
                 rkeyApp.SetValue(regKey, Application.ExecutablePath + " /autoStart");

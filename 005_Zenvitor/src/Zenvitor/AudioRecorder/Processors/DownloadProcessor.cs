@@ -78,6 +78,10 @@ namespace Zenvitor.AudioRecorder.Processors
             {
                 return;
             }
+            // The page and the save at exit read the queue through this.
+            DownloadingList = downloadList;
+            onUpdatingUrl -= SetFoundUrl;
+            onUpdatingUrl += SetFoundUrl;
 
             try
             {
@@ -122,6 +126,8 @@ namespace Zenvitor.AudioRecorder.Processors
             if (listMgrThd == null)
             {
                 listMgrThd = new Thread(ListMgrProc);
+                // The manager loops for ever, so it must not keep the process alive after exit.
+                listMgrThd.IsBackground = true;
                 listMgrThd.Start();
             }
         }
@@ -233,6 +239,19 @@ namespace Zenvitor.AudioRecorder.Processors
         /// <param name="finishedTracks"></param>
         private static void PollingTrackList(ref int downloadingCount, List<DownTrack> invalidTracks, List<DownTrack> finishedTracks)
         {
+            // Running downloads are counted first, so a waiting track ahead of them in the list
+            // can't start beyond the limit. A paused track holds no slot.
+            for (int i = 0; i < downloadList.Count; i++)
+            {
+                DownTrack track = downloadList.GetTrack(i) as DownTrack;
+                if (track != null && !track.GettingUrl && !track.WaittingStart
+                    && (track.DownloadState == MusicDownloader.enumDownloadState.STATE_DOWNLOADING
+                    || track.DownloadState == MusicDownloader.enumDownloadState.STATE_CONNECTION))
+                {
+                    downloadingCount++;
+                }
+            }
+
             for (int i = 0; i < downloadList.Count; i++)
             {
                 DownTrack dtrack = downloadList.GetTrack(i) as DownTrack;
@@ -275,13 +294,6 @@ namespace Zenvitor.AudioRecorder.Processors
                 {
                     //finished
                     finishedTracks.Add(dtrack);
-                }
-                else if (dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_DOWNLOADING
-                    || dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_PAUSED
-                    || dtrack.DownloadState == MusicDownloader.enumDownloadState.STATE_CONNECTION)
-                {
-                    //in downloading
-                    downloadingCount++;
                 }
             }
         }
@@ -346,6 +358,18 @@ namespace Zenvitor.AudioRecorder.Processors
                 onUpdatingUrl(new TrackItemWithUrl(item.GUID, entry.Url), EventArgs.Empty);
 
                 dtrack.GettingUrl = false;
+            }
+        }
+
+        /// <summary>
+        /// Hands a looked-up URL to the tracks of that TrackItem, so the next pass starts them.
+        /// </summary>
+        static void SetFoundUrl(object sender, EventArgs e)
+        {
+            TrackItemWithUrl found = sender as TrackItemWithUrl;
+            foreach (ITrack track in downloadList.GetTracksByRelatedObjID(found.ID))
+            {
+                ((DownTrack)track).SetUrl(found.Url);
             }
         }
 

@@ -231,17 +231,17 @@ namespace Zenvitor.AudioRecorder.Processors
         private static void IntializeDefaultOutputDirectory()
         {
             // default output path is "MyMusic\Zenvitor\App.CommonName\..."
-            defaultOutputDir = string.Format("{0}\\Zenvitor\\{1}\\", Environment.GetFolderPath(Environment.SpecialFolder.MyMusic), App.CommonName);
+            defaultOutputDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyMusic), "Zenvitor", App.CommonName) + Path.DirectorySeparatorChar;
             // If the root cannot be created, the program's startup folder becomes the root, and
             // every subfolder below is then created next to the executable instead.
             if (!CreateDir(defaultOutputDir))
             {
                 // Failed, using exe dir
-                defaultOutputDir = System.Windows.Forms.Application.StartupPath + "\\";
+                defaultOutputDir = System.Windows.Forms.Application.StartupPath + Path.DirectorySeparatorChar;
             }
 
             // reset the record file defaultOutputDir to MyMusic\Zenvitor\App.CommonName\Recording\...
-            defaultRecordingOutputDir = Path.Combine(defaultOutputDir, "Recording\\");
+            defaultRecordingOutputDir = Path.Combine(defaultOutputDir, "Recording") + Path.DirectorySeparatorChar;
             // Each subfolder is tried independently. A failure for one does not affect the others
             // and only redirects that one to the root.
             if (!CreateDir(defaultRecordingOutputDir))
@@ -251,7 +251,7 @@ namespace Zenvitor.AudioRecorder.Processors
             }
 
             // reset the download file defaultOutputDir to MyMusic\Zenvitor\App.CommonName\Download\...
-            defaultDownloadOutputDir = Path.Combine(defaultOutputDir, "Download\\");
+            defaultDownloadOutputDir = Path.Combine(defaultOutputDir, "Download") + Path.DirectorySeparatorChar;
             if (!CreateDir(defaultDownloadOutputDir))
             {
                 // Failed, using defaultOutputDir
@@ -259,7 +259,7 @@ namespace Zenvitor.AudioRecorder.Processors
             }
 
             // reset the editor file defaultOutputDir to MyMusic\Zenvitor\App.CommonName\Editor\...
-            defaultEditorOutputDir = Path.Combine(defaultOutputDir, "Editor\\");
+            defaultEditorOutputDir = Path.Combine(defaultOutputDir, "Editor") + Path.DirectorySeparatorChar;
             if (!CreateDir(defaultEditorOutputDir))
             {
                 // Failed, using defaultOutputDir
@@ -267,14 +267,14 @@ namespace Zenvitor.AudioRecorder.Processors
             }
 
             // reset the convert file defaultOutputDir to MyMusic\Zenvitor\App.CommonName\Convert\...
-            defaultConvertOutputDir = Path.Combine(defaultOutputDir, "Convert\\");
+            defaultConvertOutputDir = Path.Combine(defaultOutputDir, "Convert") + Path.DirectorySeparatorChar;
             if (!CreateDir(defaultConvertOutputDir))
             {
                 // Failed, using defaultOutputDir
                 defaultConvertOutputDir = defaultOutputDir;
             }
 
-            defaultTextToAudioOutputDir = Path.Combine(defaultOutputDir, "TextToAudio\\");
+            defaultTextToAudioOutputDir = Path.Combine(defaultOutputDir, "TextToAudio") + Path.DirectorySeparatorChar;
             if (!CreateDir(defaultTextToAudioOutputDir))
             {
                 defaultTextToAudioOutputDir = defaultOutputDir;

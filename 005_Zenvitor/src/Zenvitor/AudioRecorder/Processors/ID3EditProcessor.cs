@@ -87,6 +87,23 @@ namespace Zenvitor.AudioRecorder.Processors
         }
 
         /// <summary>
+        /// Show OpenFileDialog to choose audio files; empty when cancelled
+        /// </summary>
+        public static string[] BrowseAudioFiles(Form callerForm)
+        {
+            using (OpenFileDialog openFileDialog = new OpenFileDialog())
+            {
+                openFileDialog.Multiselect = true;
+                openFileDialog.Filter = id3SupportedFilesFilter;
+                if (openFileDialog.ShowDialog(callerForm) == DialogResult.OK)
+                {
+                    return openFileDialog.FileNames;
+                }
+            }
+            return new string[0];
+        }
+
+        /// <summary>
         /// Show OpenFileDialog to open a image file
         /// </summary>
         public static string BrowseImageFile(Form callerForm)

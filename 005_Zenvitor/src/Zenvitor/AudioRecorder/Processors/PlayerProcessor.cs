@@ -135,6 +135,12 @@ namespace Zenvitor.AudioRecorder.Processors
         /// </summary>
         public static ISafeInvokable UIPlayExecuter { get; set; }
 
+        /// <summary>
+        /// The list the current item was played from, which the player bar walks with previous and
+        /// next; null when the item came from nowhere in particular.
+        /// </summary>
+        public static IPlayItemHolder PlayItemHolder { get; set; }
+
         #endregion
 
 
@@ -393,6 +399,12 @@ namespace Zenvitor.AudioRecorder.Processors
             // The second slow step derives direct playback URLs from the entry's URL, passing
             // Player.GetWMPVersion() as it stands.
             string[] playerbackUrls = Downloader.GetYouTubePlaybackableUrl(youTubeUrl, Player.GetWMPVersion(), true);
+            // A video with none of the format ids listed there still has the audio-only stream the
+            // search found for it.
+            if ((playerbackUrls == null || playerbackUrls.Length == 0) && !string.IsNullOrEmpty(entry.PlaybackUrl))
+            {
+                playerbackUrls = new string[] { entry.PlaybackUrl };
+            }
 
             // item changed
             if (PlayingTrackItem == null || PlayingTrackItem.GUID != track.GUID)

@@ -387,6 +387,12 @@ namespace Zenvitor.AudioRecorder.Processors
             IsRecording = false;
 
             log.InfoFormat("Rec stopped, type: {0}, file: {1}, deleted: {2}.", stopType.ToString(), outputFile, fileDeleted.ToString());
+
+            // With a playlist to record to, the new file joins the library's recorded playlist.
+            if (RecordingPlaylist != null && !fileDeleted && File.Exists(outputFile))
+            {
+                Zenvitor.AudioLibrary.Library.AppendFiles(new string[] { outputFile });
+            }
         }
 
         #endregion

@@ -254,7 +254,9 @@ namespace Zenvitor.AudioRecorder.Processors
             }
 
             timmer = new Timer();
-            timmer.Interval = 1000;
+            // Twice a second: a tick interval a little over a second could step over a task's
+            // one-second start window (IsStartTime).
+            timmer.Interval = 500;
             timmer.Tick += (param0, param1) => OnTick();
             timmer.Start();
         }

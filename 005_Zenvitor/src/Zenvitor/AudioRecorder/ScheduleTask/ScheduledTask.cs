@@ -407,7 +407,7 @@ namespace Zenvitor.AudioRecorder.ScheduleTask
 
             RepeatedCount++;
 
-            if (RepeatEnabled && RepeatedCount < RepeatStopCount)
+            if (RepeatEnabled && (RepeatStopManually || RepeatedCount < RepeatStopCount))
             {
                 new Thread(new ThreadStart(() =>
                 {

@@ -18,7 +18,15 @@ namespace Zenvitor.AudioRecorder.Utilities
             {
                 try
                 {
-                    Process.Start(url);
+                    // Mono's shell execute does not reach xdg-open, so it is called directly.
+                    if (System.Environment.OSVersion.Platform == System.PlatformID.Unix)
+                    {
+                        Process.Start("xdg-open", "\"" + url + "\"");
+                    }
+                    else
+                    {
+                        Process.Start(url);
+                    }
                 }
                 catch
                 {

@@ -1,0 +1,224 @@
+/*
+ * Issue 10: the Download page (DownloadContent), the queue (DownloadProcessor, DownTrack) and Video
+ * to MP3, against the stand-in video site (stubs/server/services/video.py) through the video helper.
+ * A page of the site becomes an MP3 of the track's length in the download folder and lands in the
+ * downloaded list; so does a search result; pause and resume; a bad address fails with its log;
+ * the lists come back after a restart.
+ */
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using Xunit;
+using Zenvitor.AudioRecorder.Controls;
+using Zenvitor.AudioRecorder.Data;
+using Zenvitor.AudioRecorder.Forms;
+using Zenvitor.AudioRecorder.IO;
+using Zenvitor.AudioRecorder.Processors;
+using Zenvitor.MusicDownloader;
+using Zenvitor.SearchMusic;
+
+namespace Zenvitor.AudioRecorder.Tests
+{
+    [Collection("app")]
+    public class DownloadTests
+    {
+        private const string Site = "http://video.example/watch?v=";
+        private readonly DownloadContent page;
+
+        public DownloadTests()
+        {
+            Ui.Start();
+            Zenvitor.MusicDownloader.Config.VideoHelperFile = SearchPageTests.StubFile("yt-dlp");
+            page = Ui.Run(() =>
+            {
+                AudioRecorderForm.ShowContent(ContentType.Download, 0);
+                return Ui.Field<DownloadContent>(AudioRecorderForm.Instance, "contentDownload");
+            });
+        }
+
+        private DataGridView Grid(string name)
+        {
+            return Ui.Field<DataGridView>(page, name);
+        }
+
+        /// <summary>The track shown in the downloaded list with that file, once it is there.</summary>
+        private Track WaitDownloaded(string file, int timeoutMs = 60000)
+        {
+            return Ui.WaitFor(() => Grid("gridDownloaded").Rows.Cast<DataGridViewRow>().Select(r => (Track)r.Tag)
+                .FirstOrDefault(t => t.FullPath == file), timeoutMs);
+        }
+
+        private static double Seconds(string file)
+        {
+            var probe = Process.Start(new ProcessStartInfo("ffprobe", "-v error -show_entries format=duration -of csv=p=0 \"" + file + "\"")
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+            });
+            string output = probe.StandardOutput.ReadToEnd();
+            probe.WaitForExit();
+            return double.Parse(output.Trim(), System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        private static string NewFile(string name)
+        {
+            return Path.Combine(AppConfig.DownOutputDir, name + "-" + Guid.NewGuid().ToString("N").Substring(0, 6) + ".mp3");
+        }
+
+        private void ClickOn(string button, DownTrack dtrack)
+        {
+            Ui.Run(() =>
+            {
+                var grid = Grid("gridDownloading");
+                grid.ClearSelection();
+                grid.Rows.Cast<DataGridViewRow>().Single(r => r.Tag == dtrack).Selected = true;
+                Ui.Click(Ui.Field<RoundButton2>(page, button));
+            });
+        }
+
+        [Fact]
+        public void VideoToMp3QueuesAValidUrlThatBecomesAnMp3InTheDownloadedList()
+        {
+            DownTrack queued = null;
+            EventHandler adding = (s, e) => queued = (DownTrack)s;
+            DownloadProcessor.OnAddingToDownload += adding;
+            Ui.Post(() =>
+            {
+                using (var form = new VideoToMP3Form())
+                {
+                    form.ShowDialog(AudioRecorderForm.Instance);
+                }
+            });
+            var dialog = Ui.WaitForForm<VideoToMP3Form>();
+            Ui.Run(() =>
+            {
+                var url = Ui.Field<TextBox>(dialog, "txtUrl");
+                var ok = Ui.Field<RoundButton2>(dialog, "btnOK");
+                url.Text = "not a video address";
+                Assert.False(ok.Enabled);
+                url.Text = Site + "t02";
+                Assert.True(ok.Enabled);
+                Ui.Click(ok);
+            });
+            Ui.WaitClosed<VideoToMP3Form>();
+
+            DownloadProcessor.OnAddingToDownload -= adding;
+            Assert.Equal(Site + "t02", queued.Url);
+            string file = queued.FullPath;
+            Track done = WaitDownloaded(file);
+
+            Assert.Equal(AppConfig.DownOutputDir.TrimEnd('/'), Path.GetDirectoryName(file));
+            Assert.Equal(207, Seconds(file), 0);
+            Assert.InRange(done.Duration, 206000, 208000);
+        }
+
+        [Fact]
+        public void SearchResultsAreLookedUpAndDownloadedOneAtATime()
+        {
+            var items = new[] { new TrackItem { GUID = Guid.NewGuid().ToString(), ArtistName = "The Sines", TrackName = "Phase Lock", AlbumName = "Pure Tones", Duration = 163 },
+                                new TrackItem { GUID = Guid.NewGuid().ToString(), ArtistName = "The Squares", TrackName = "Odd Harmonics", AlbumName = "Duty Cycle", Duration = 198 } };
+            var tracks = items.Select(i => new DownTrack(i)).ToArray();
+            Assert.Equal(163000, tracks[0].Duration);
+            foreach (var t in tracks)
+            {
+                DownloadProcessor.AddToDownload(t, true);
+            }
+
+            int mostAtOnce = 0;
+            var watch = Stopwatch.StartNew();
+            while (tracks.Any(t => t.DownloadState != enumDownloadState.STATE_COMPLETED) && watch.ElapsedMilliseconds < 60000)
+            {
+                mostAtOnce = Math.Max(mostAtOnce, tracks.Count(t => t.DownloadState == enumDownloadState.STATE_CONNECTION || t.DownloadState == enumDownloadState.STATE_DOWNLOADING));
+                Thread.Sleep(20);
+            }
+
+            Assert.Equal(1, mostAtOnce);
+            Assert.Equal(Path.Combine(AppConfig.DownOutputDir, "Phase Lock.mp3"), tracks[0].FullPath);
+            WaitDownloaded(tracks[1].FullPath);
+            Assert.Equal(163, Seconds(WaitDownloaded(tracks[0].FullPath).FullPath), 0);
+            // The tag is written just after the completed state.
+            Ui.WaitFor(() => Zenvitor.Utils.ID3.Tag.GetTag(tracks[1].FullPath, false)?.Performer == "The Squares" ? "tagged" : null, 10000);
+        }
+
+        [Fact]
+        public void PauseHoldsADownloadAndResumeFinishesIt()
+        {
+            var dtrack = new DownTrack(Site + "t04", NewFile("paused"));
+            DownloadProcessor.AddToDownload(dtrack, true);
+            Ui.WaitFor(() => dtrack.DownloadState == enumDownloadState.STATE_CONNECTION ? "started" : null);
+
+            ClickOn("btnPause", dtrack);
+            Thread.Sleep(3000);
+            Assert.Equal(enumDownloadState.STATE_PAUSED, dtrack.DownloadState);
+            Assert.False(File.Exists(dtrack.FullPath));
+            Assert.Contains("# Paused #", dtrack.LogText);
+
+            ClickOn("btnResume", dtrack);
+            WaitDownloaded(dtrack.FullPath);
+            Assert.Equal(231, Seconds(dtrack.FullPath), 0);
+        }
+
+        [Fact]
+        public void ABadAddressFailsWithItsLog()
+        {
+            var dtrack = new DownTrack(Site + "nosuchvideo", NewFile("bad"));
+            DownloadProcessor.AddToDownload(dtrack, true);
+
+            Ui.WaitFor(() => dtrack.DownloadState == enumDownloadState.STATE_ERROR ? "failed" : null, 60000);
+
+            Assert.Contains("RETRY 3", dtrack.LogText);
+            Assert.Contains("STATE_ERROR", dtrack.LogText);
+            Assert.Equal(DataGridViewProcessCell.CellStatus.Failed, Ui.Run(() =>
+                ((DataGridViewProcessCell)Grid("gridDownloading").Rows.Cast<DataGridViewRow>().Single(r => r.Tag == dtrack).Cells[2]).Status));
+            Ui.Post(() => ClickOn("btnLogs", dtrack));
+            var logs = Ui.WaitForForm<DownloadLogsForm>();
+            Assert.Contains("nosuchvideo", Ui.Run(() => Ui.Field<TextBox>(logs, "textBox").Text));
+            Ui.Run(() => logs.Close());
+            ClickOn("btnRemove", dtrack);
+            Ui.WaitFor(() => Grid("gridDownloading").Rows.Cast<DataGridViewRow>().Any(r => r.Tag == dtrack) ? null : "removed");
+        }
+
+        /// <summary>
+        /// The queue as the exit saves it and the start restores it (paused, with its tags and
+        /// format), and the downloaded list as a restarted page reads it.
+        /// </summary>
+        [Fact]
+        public void ListsSurviveARestart()
+        {
+            AppConfig.DownOutputFormat = "FLAC";
+            var queued = new DownTrack(new TrackItem { GUID = Guid.NewGuid().ToString(), ArtistName = "The Saws", TrackName = "Blue Ramp", AlbumName = "Rising Edge", Duration = 254 }, Site + "t07");
+            AppConfig.DownOutputFormat = "MP3";
+            var list = new TrackList();
+            list.AddTrack(queued);
+            DownloadIO.SaveDownloadingItems(list);
+
+            var restored = DownloadIO.LoadDwonloadingItems().Single();
+
+            Assert.Equal(queued.Url, restored.Url);
+            Assert.Equal(queued.FullPath, restored.FullPath);
+            Assert.Equal("FLAC", restored.DownloadFormat);
+            Assert.Equal("Rising Edge", restored.ID3Album);
+            Assert.Equal(254000, restored.Duration);
+            Assert.Equal(254, restored.TrackItem.Duration);
+            Assert.Equal(enumDownloadState.STATE_PAUSED, restored.DownloadState);
+
+            var file = NewFile("kept");
+            File.WriteAllBytes(file, new byte[417]);
+            var completed = new TrackList();
+            completed.AddTrack(new Track(file) { Duration = 123000, Size = 417, DateAdded = "2026-01-02" });
+            DownloadIO.SaveCompletedItems(completed);
+            Ui.Run(() =>
+            {
+                var again = new DownloadContent();
+                again.OnInitialize();
+                var row = Ui.Field<DataGridView>(again, "gridDownloaded").Rows.Cast<DataGridViewRow>().Single();
+                again.OnFormClosing();
+                Assert.Equal(file, ((Track)row.Tag).FullPath);
+                Assert.Equal(123000, ((Track)row.Tag).Duration);
+            });
+        }
+    }
+}
