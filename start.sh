@@ -8,7 +8,6 @@ eval "$(stubs/server/run.sh)" || exit 1
 # Windows Explorer stand-in (stubs/explorer): "open folder" hands the folder to xdg-open.
 export PATH="$PWD/stubs/explorer:$PATH"
 export ZENVITOR_VIDEO_HELPER="$PWD/stubs/server/yt-dlp"
-export MONO_IOMAP=all
 cd "$BIN"
 if [ -n "$DISPLAY" ]; then exec mono Zenvitor.exe "$@"; fi
 exec xvfb-run -a -s '-screen 0 1280x1024x24' mono Zenvitor.exe "$@"
