@@ -186,6 +186,7 @@ namespace Zenvitor.AudioRecorder.Tests
                 Ui.Field<NumericUpDown>(silence, "nudLength").Value = 2000;
                 Ui.Click(Ui.Field<Control>(silence, "btnOK"));
             });
+            WaitEdited();
             Near(5, "lblTotalDuration");
             Near(2, "lblSelectionDuration");
 

@@ -52,6 +52,7 @@ namespace Zenvitor.AudioRecorder.Tests
             {
                 if (marshal != null)
                 {
+                    Settle();
                     return;
                 }
                 Root = Path.Combine(Path.GetTempPath(), "zenvitor-apptests-" + Process.GetCurrentProcess().Id);
@@ -132,6 +133,7 @@ namespace Zenvitor.AudioRecorder.Tests
         /// <summary>Runs the action later on the UI thread, for actions that open a modal dialog.</summary>
         public static void Post(Action action)
         {
+            Interlocked.Increment(ref pending);
             marshal.BeginInvoke((MethodInvoker)(() =>
             {
                 try
@@ -142,7 +144,35 @@ namespace Zenvitor.AudioRecorder.Tests
                 {
                     posted = ex;
                 }
+                finally
+                {
+                    Interlocked.Decrement(ref pending);
+                }
             }));
+        }
+
+        /// <summary>Posted actions that have not returned yet, e.g. a dialog's modal loop.</summary>
+        private static int pending;
+
+        /// <summary>
+        /// Before a test: the dialogs an earlier test left open are closed and every posted action has
+        /// returned, so no modal loop of it (which disables the other windows) is still winding down.
+        /// </summary>
+        private static void Settle()
+        {
+            var watch = Stopwatch.StartNew();
+            while (pending > 0 && watch.ElapsedMilliseconds < 15000)
+            {
+                Run(() =>
+                {
+                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.Visible).ToArray())
+                    {
+                        form.Close();
+                    }
+                });
+                Thread.Sleep(100);
+            }
+            posted = null;
         }
 
         /// <summary>Polls func on the UI thread until it gives something, for at most the timeout.</summary>
@@ -176,10 +206,15 @@ namespace Zenvitor.AudioRecorder.Tests
             return WaitFor(() => Application.OpenForms.OfType<TForm>().FirstOrDefault(f => f.Visible), timeoutMs);
         }
 
-        /// <summary>Waits until no visible form of the type is left.</summary>
+        /// <summary>
+        /// Waits until no visible form of the type is left and, for a form shown once at a time, until
+        /// its ShowForm has returned (showingInstance cleared): until then a new ShowForm only brings the
+        /// closing one to the front.
+        /// </summary>
         public static void WaitClosed<TForm>(int timeoutMs = 15000) where TForm : Form
         {
-            WaitFor(() => Application.OpenForms.OfType<TForm>().Any(f => f.Visible) ? null : "closed", timeoutMs);
+            var showing = typeof(TForm).GetField("showingInstance", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
+            WaitFor(() => Application.OpenForms.OfType<TForm>().Any(f => f.Visible) || (showing != null && showing.GetValue(null) != null) ? null : "closed", timeoutMs);
         }
 
         /// <summary>A private field of the program's object, e.g. a control of a form.</summary>
