@@ -413,6 +413,12 @@ Public Class Player
 
     Private Shared Sub onMediaPlayer_PlayStateChange(sender As Object, e As _WMPOCXEvents_PlayStateChangeEvent)
 
+        ' WMP raises its states after the calls return: once ZPlay has taken over, a change that
+        ' still comes is the end of the stopped WMP play and no longer the player's state.
+        If m_playerType <> enumPlayerType.PLAYER_WMP Then
+            m_stopPending = False
+            Return
+        End If
 
         Try
             Select Case e.newState

@@ -173,7 +173,7 @@ namespace Zenvitor.AudioRecorder.Tests
         }
 
         [Fact]
-        public void PlayATrackAndWalkTheListWithNext()
+        public void PlayATrackAndWalkTheListWithNextAndBack()
         {
             // Long enough not to end while the list is walked.
             MakePlaylistOfTwo(30);
@@ -190,6 +190,9 @@ namespace Zenvitor.AudioRecorder.Tests
             Ui.WaitFor(() => !next.Enabled ? "last" : null);
             Assert.True(Ui.Run(() => Ui.Field<RoundButton2>(bar, "btnPrevious").Enabled));
             Assert.Equal(1, Ui.Run(() => Ui.Field<DataGridView>(page, "gridTracks").CurrentRow.Index));
+            Ui.Run(() => Ui.Click(Ui.Field<RoundButton2>(bar, "btnPrevious")));
+            Ui.WaitFor(() => PlayerProcessor.PlayingTrack != null && PlayerProcessor.PlayingTrack.FileName == "two.mp3" ? "previous" : null);
+            Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
         }
 
         [Fact]

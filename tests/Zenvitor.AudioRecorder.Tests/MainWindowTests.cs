@@ -176,6 +176,10 @@ namespace Zenvitor.AudioRecorder.Tests
             string message = "Feedback test " + Guid.NewGuid();
             Ui.Post(() => Item("tsmiFeedback").PerformClick());
             var dialog = Ui.WaitFor(() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Text == Lang.Get("Feedback")));
+            int support = Ui.Opened().Count(u => u == Url.Support);
+            Ui.Run(() => typeof(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance | BindingFlags.NonPublic)
+                .Invoke(dialog.Controls.OfType<LinkLabel>().Single(l => l.Text == Lang.Get("Support")), new object[] { new LinkLabelLinkClickedEventArgs(null) }));
+            Ui.WaitFor(() => Ui.Opened().Count(u => u == Url.Support) > support ? "opened" : null, 5000);
             Ui.Post(() =>
             {
                 var boxes = dialog.Controls.OfType<TextBox>().ToArray();

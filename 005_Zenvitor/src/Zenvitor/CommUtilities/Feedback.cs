@@ -166,7 +166,15 @@ namespace Zenvitor.CommUtilities
         {
             try
             {
-                System.Diagnostics.Process.Start(url);
+                // Mono's shell execute does not reach xdg-open, so it is called directly there.
+                if (Environment.OSVersion.Platform == PlatformID.Unix)
+                {
+                    System.Diagnostics.Process.Start("xdg-open", "\"" + url + "\"");
+                }
+                else
+                {
+                    System.Diagnostics.Process.Start(url);
+                }
             }
             catch (Exception)
             {
