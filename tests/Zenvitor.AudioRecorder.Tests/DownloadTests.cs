@@ -138,9 +138,10 @@ namespace Zenvitor.AudioRecorder.Tests
             Assert.Equal(1, mostAtOnce);
             Assert.Equal(Path.Combine(AppConfig.DownOutputDir, "Phase Lock.mp3"), tracks[0].FullPath);
             WaitDownloaded(tracks[1].FullPath);
-            Assert.Equal(163, Seconds(WaitDownloaded(tracks[0].FullPath).FullPath), 0);
-            // The tag is written just after the completed state.
+            // The tag is written just after the completed state; the length is read once it is in.
             Ui.WaitFor(() => Zenvitor.Utils.ID3.Tag.GetTag(tracks[1].FullPath, false)?.Performer == "The Squares" ? "tagged" : null, 10000);
+            Ui.WaitFor(() => Zenvitor.Utils.ID3.Tag.GetTag(tracks[0].FullPath, false)?.Performer == "The Sines" ? "tagged" : null, 10000);
+            Assert.Equal(163, Seconds(WaitDownloaded(tracks[0].FullPath).FullPath), 0);
         }
 
         [Fact]

@@ -244,6 +244,8 @@ namespace Zenvitor.AudioRecorder.Tests
             {
                 Assert.True(Ui.Run(() => StartWav(new Record() { StopType = enumRecStopType.NoStop, StopDuration = 1500 })));
                 Assert.Equal(1500L, Rec.Options.StopForDuration);
+                // This handler runs after the program's own, which already shows the recording stopped.
+                Ui.WaitFor(() => duration > 0 ? "stopped" : null);
                 WaitStopped();
             }
             finally

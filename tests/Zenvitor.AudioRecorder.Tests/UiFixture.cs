@@ -155,21 +155,28 @@ namespace Zenvitor.AudioRecorder.Tests
         private static int pending;
 
         /// <summary>
-        /// Before a test: the dialogs an earlier test left open are closed and every posted action has
-        /// returned, so no modal loop of it (which disables the other windows) is still winding down.
+        /// Before a test: the dialogs an earlier test left open are closed, every posted action has
+        /// returned and no modal loop is still winding down (a dialog stays Modal, and Mono keeps the
+        /// other windows disabled, until its ShowDialog returns; a disabled window ignores Close).
         /// </summary>
         private static void Settle()
         {
             var watch = Stopwatch.StartNew();
-            while (pending > 0 && watch.ElapsedMilliseconds < 15000)
+            while (watch.ElapsedMilliseconds < 15000)
             {
-                Run(() =>
+                bool busy = Run(() =>
                 {
-                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.Visible).ToArray())
+                    Form[] modal = Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToArray();
+                    foreach (Form form in modal.Where(f => f.Visible))
                     {
                         form.Close();
                     }
+                    return modal.Length > 0 || !AudioRecorderForm.Instance.Enabled;
                 });
+                if (!busy && pending == 0)
+                {
+                    break;
+                }
                 Thread.Sleep(100);
             }
             posted = null;
@@ -207,14 +214,15 @@ namespace Zenvitor.AudioRecorder.Tests
         }
 
         /// <summary>
-        /// Waits until no visible form of the type is left and, for a form shown once at a time, until
-        /// its ShowForm has returned (showingInstance cleared): until then a new ShowForm only brings the
-        /// closing one to the front.
+        /// Waits until no form of the type is visible or still modal (its ShowDialog not yet returned,
+        /// the other windows still disabled) and, for a form shown once at a time, until its ShowForm
+        /// has returned (showingInstance cleared): until then a new ShowForm only brings the closing
+        /// one to the front.
         /// </summary>
         public static void WaitClosed<TForm>(int timeoutMs = 15000) where TForm : Form
         {
             var showing = typeof(TForm).GetField("showingInstance", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
-            WaitFor(() => Application.OpenForms.OfType<TForm>().Any(f => f.Visible) || (showing != null && showing.GetValue(null) != null) ? null : "closed", timeoutMs);
+            WaitFor(() => Application.OpenForms.OfType<TForm>().Any(f => f.Visible || f.Modal) || (showing != null && showing.GetValue(null) != null) ? null : "closed", timeoutMs);
         }
 
         /// <summary>A private field of the program's object, e.g. a control of a form.</summary>
