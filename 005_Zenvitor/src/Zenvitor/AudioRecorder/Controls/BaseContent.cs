@@ -43,6 +43,20 @@ namespace Zenvitor.AudioRecorder.Controls
         }
 
         /// <summary>
+        /// What every list of the pages shares: read-only rows, selected whole, that the user neither
+        /// adds, deletes nor resizes, and no row headers.
+        /// </summary>
+        protected static void SetUpList(DataGridView grid)
+        {
+            grid.AllowUserToAddRows = false;
+            grid.AllowUserToDeleteRows = false;
+            grid.AllowUserToResizeRows = false;
+            grid.ReadOnly = true;
+            grid.RowHeadersVisible = false;
+            grid.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
+        }
+
+        /// <summary>
         /// Runs the callback on the UI thread and waits for it.
         /// </summary>
         public void SafeInvokeCallback(MethodInvoker callback)

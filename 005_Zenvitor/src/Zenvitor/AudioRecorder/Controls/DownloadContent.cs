@@ -339,14 +339,9 @@ namespace Zenvitor.AudioRecorder.Controls
             DataGridView grid = new DataGridView();
             grid.Name = name;
             grid.Dock = DockStyle.Fill;
-            grid.AllowUserToAddRows = false;
-            grid.AllowUserToDeleteRows = false;
-            grid.AllowUserToResizeRows = false;
-            grid.ReadOnly = true;
-            grid.RowHeadersVisible = false;
+            SetUpList(grid);
             grid.BackgroundColor = Color.White;
             grid.BorderStyle = BorderStyle.None;
-            grid.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill;
             foreach (string column in columns)
             {

@@ -588,13 +588,8 @@ namespace Zenvitor.AudioRecorder.Controls
             this.pnlTrackButtons.Controls.AddRange(new Control[] { this.btnPlay, this.btnAddFiles, this.btnRemove, this.btnRecycle, this.btnRenameTrack, this.btnOpenFolder, this.btnEditTags });
 
             this.gridTracks.Name = "gridTracks";
-            this.gridTracks.AllowUserToAddRows = false;
-            this.gridTracks.AllowUserToDeleteRows = false;
-            this.gridTracks.AllowUserToResizeRows = false;
-            this.gridTracks.ReadOnly = true;
+            SetUpList(this.gridTracks);
             this.gridTracks.MultiSelect = true;
-            this.gridTracks.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
-            this.gridTracks.RowHeadersVisible = false;
             this.gridTracks.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill;
             this.gridTracks.BackgroundColor = Color.White;
             this.gridTracks.BorderStyle = BorderStyle.FixedSingle;

@@ -296,14 +296,9 @@ namespace Zenvitor.AudioRecorder.Controls
             this.colFrom.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
 
             this.dgvStations.Name = "dgvStations";
-            this.dgvStations.AllowUserToAddRows = false;
-            this.dgvStations.AllowUserToDeleteRows = false;
-            this.dgvStations.AllowUserToResizeRows = false;
-            this.dgvStations.ReadOnly = true;
+            SetUpList(this.dgvStations);
             this.dgvStations.MultiSelect = false;
-            this.dgvStations.RowHeadersVisible = false;
             this.dgvStations.ScrollBars = ScrollBars.Vertical;
-            this.dgvStations.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             this.dgvStations.BackgroundColor = ResMgr.Table.MainListOddRowBackColor;
             this.dgvStations.BorderStyle = BorderStyle.None;
             this.dgvStations.RowTemplate.Height = DpiProcessor.GetScaledValue(48, ScaleXY.Y);

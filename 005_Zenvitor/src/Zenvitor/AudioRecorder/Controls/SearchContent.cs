@@ -415,13 +415,8 @@ namespace Zenvitor.AudioRecorder.Controls
             this.colDuration.Width = DpiProcessor.GetScaledValue(80, ScaleXY.X);
 
             this.dgvResults.Name = "dgvResults";
-            this.dgvResults.AllowUserToAddRows = false;
-            this.dgvResults.AllowUserToDeleteRows = false;
-            this.dgvResults.AllowUserToResizeRows = false;
-            this.dgvResults.ReadOnly = true;
-            this.dgvResults.RowHeadersVisible = false;
+            SetUpList(this.dgvResults);
             this.dgvResults.ScrollBars = ScrollBars.Vertical;
-            this.dgvResults.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             this.dgvResults.BackgroundColor = ResMgr.Table.MainListOddRowBackColor;
             this.dgvResults.BorderStyle = BorderStyle.None;
             this.dgvResults.RowTemplate.Height = DpiProcessor.GetScaledValue(36, ScaleXY.Y);

@@ -401,10 +401,10 @@ namespace Zenvitor.AudioRecorder.Forms
             this.btnOpenFolder.Click += new EventHandler(this.btnOpenFolder_Click);
             this.pgbTotal = new ProgressBar() { Name = "pgbTotal", Width = DpiProcessor.GetScaledValue(600, ScaleXY.X) };
             this.lblStatus = new Label() { Name = "lblStatus", AutoSize = true, MaximumSize = new Size(DpiProcessor.GetScaledValue(600, ScaleXY.X), 0) };
-            this.btnRip = NewButton("btnRip", this.btnRip_Click);
+            this.btnRip = DialogLayout.NewButton("btnRip", this.btnRip_Click);
             this.btnRip.ColorStyle = RoundButton2.ColorStyles.Blue;
-            this.btnCancel = NewButton("btnCancel", this.btnCancel_Click);
-            this.btnClose = NewButton("btnClose", this.btnClose_Click);
+            this.btnCancel = DialogLayout.NewButton("btnCancel", this.btnCancel_Click);
+            this.btnClose = DialogLayout.NewButton("btnClose", this.btnClose_Click);
 
             var top = new FlowLayoutPanel()
             {
@@ -414,31 +414,10 @@ namespace Zenvitor.AudioRecorder.Forms
                 AutoSize = true,
                 Padding = DpiProcessor.GetScaledPadding(8, 4, 8, 4),
             };
-            top.Controls.Add(NewRow(new Label() { AutoSize = true, Text = Lang.Get("CDRipperDrive") }, this.cboDrives, this.lblState));
+            top.Controls.Add(DialogLayout.NewRow(new Label() { AutoSize = true, Text = Lang.Get("CDRipperDrive") }, this.cboDrives, this.lblState));
             top.Controls.Add(this.lblAlbum);
-            var options = new FlowLayoutPanel()
-            {
-                Dock = DockStyle.Bottom,
-                FlowDirection = FlowDirection.TopDown,
-                WrapContents = false,
-                AutoSize = true,
-                Padding = DpiProcessor.GetScaledPadding(8, 4, 8, 4),
-            };
-            options.Controls.Add(NewRow(new Label() { AutoSize = true, Text = Lang.Get("Format") }, this.cboFormat,
-                                        new Label() { AutoSize = true, Text = Lang.Get("Quality") }, this.cboQuality));
-            options.Controls.Add(NewRow(new Label() { AutoSize = true, Text = Lang.Get("OutputDirectory") }, this.txtOutputDir, this.btnBrowse, this.btnOpenFolder));
-            options.Controls.Add(this.pgbTotal);
-            options.Controls.Add(this.lblStatus);
-            var buttons = new FlowLayoutPanel()
-            {
-                Dock = DockStyle.Bottom,
-                FlowDirection = FlowDirection.RightToLeft,
-                Height = DpiProcessor.GetScaledValue(48, ScaleXY.Y),
-                Padding = DpiProcessor.GetScaledPadding(8, 8, 8, 8),
-            };
-            buttons.Controls.Add(this.btnClose);
-            buttons.Controls.Add(this.btnCancel);
-            buttons.Controls.Add(this.btnRip);
+            var options = DialogLayout.NewOutputPanel(this.cboFormat, this.cboQuality, this.txtOutputDir, this.btnBrowse, this.btnOpenFolder, this.pgbTotal, this.lblStatus);
+            var buttons = DialogLayout.NewButtonRow(this.btnClose, this.btnCancel, this.btnRip);
 
             this.Controls.Add(this.lvTracks);
             this.Controls.Add(top);
@@ -448,20 +427,6 @@ namespace Zenvitor.AudioRecorder.Forms
             this.StartPosition = FormStartPosition.CenterParent;
             this.Name = "CDRipperForm";
             this.ResumeLayout(false);
-        }
-
-        private static RoundButton2 NewButton(string name, EventHandler click)
-        {
-            var button = new RoundButton2() { Name = name, AutoWidth = false, Size = DpiProcessor.GetScaledSize(112, 28) };
-            button.Click += click;
-            return button;
-        }
-
-        private static FlowLayoutPanel NewRow(params Control[] controls)
-        {
-            var row = new FlowLayoutPanel() { AutoSize = true, WrapContents = false };
-            row.Controls.AddRange(controls);
-            return row;
         }
         #endregion
     }

@@ -378,12 +378,12 @@ namespace Zenvitor.AudioRecorder.Forms
             this.lvFiles.Columns.Add("Size", DpiProcessor.GetScaledValue(90, ScaleXY.X));
             this.lvFiles.Columns.Add("Duration", DpiProcessor.GetScaledValue(90, ScaleXY.X));
             this.lvFiles.Columns.Add("Process", DpiProcessor.GetScaledValue(110, ScaleXY.X));
-            this.btnAdd = NewButton("btnAdd", this.btnAdd_Click);
-            this.btnRemove = NewButton("btnRemove", this.btnRemove_Click);
-            this.btnConvert = NewButton("btnConvert", this.btnConvert_Click);
+            this.btnAdd = DialogLayout.NewButton("btnAdd", this.btnAdd_Click);
+            this.btnRemove = DialogLayout.NewButton("btnRemove", this.btnRemove_Click);
+            this.btnConvert = DialogLayout.NewButton("btnConvert", this.btnConvert_Click);
             this.btnConvert.ColorStyle = RoundButton2.ColorStyles.Blue;
-            this.btnCancel = NewButton("btnCancel", this.btnCancel_Click);
-            this.btnClose = NewButton("btnClose", this.btnClose_Click);
+            this.btnCancel = DialogLayout.NewButton("btnCancel", this.btnCancel_Click);
+            this.btnClose = DialogLayout.NewButton("btnClose", this.btnClose_Click);
             this.cboFormat = new ComboBox() { Name = "cboFormat", DropDownStyle = ComboBoxStyle.DropDownList };
             this.cboQuality = new ComboBox() { Name = "cboQuality", DropDownStyle = ComboBoxStyle.DropDownList };
             this.txtOutputDir = new TextBox() { Name = "txtOutputDir", ReadOnly = true, Width = DpiProcessor.GetScaledValue(300, ScaleXY.X) };
@@ -394,31 +394,10 @@ namespace Zenvitor.AudioRecorder.Forms
             this.pgbTotal = new ProgressBar() { Name = "pgbTotal", Width = DpiProcessor.GetScaledValue(600, ScaleXY.X) };
             this.lblStatus = new Label() { Name = "lblStatus", AutoSize = true, MaximumSize = new Size(DpiProcessor.GetScaledValue(600, ScaleXY.X), 0) };
 
-            var top = NewRow(this.btnAdd, this.btnRemove);
+            var top = DialogLayout.NewRow(this.btnAdd, this.btnRemove);
             top.Dock = DockStyle.Top;
-            var options = new FlowLayoutPanel()
-            {
-                Dock = DockStyle.Bottom,
-                FlowDirection = FlowDirection.TopDown,
-                WrapContents = false,
-                AutoSize = true,
-                Padding = DpiProcessor.GetScaledPadding(8, 4, 8, 4),
-            };
-            options.Controls.Add(NewRow(new Label() { AutoSize = true, Text = Lang.Get("Format") }, this.cboFormat,
-                                        new Label() { AutoSize = true, Text = Lang.Get("Quality") }, this.cboQuality));
-            options.Controls.Add(NewRow(new Label() { AutoSize = true, Text = Lang.Get("OutputDirectory") }, this.txtOutputDir, this.btnBrowse, this.btnOpenFolder));
-            options.Controls.Add(this.pgbTotal);
-            options.Controls.Add(this.lblStatus);
-            var buttons = new FlowLayoutPanel()
-            {
-                Dock = DockStyle.Bottom,
-                FlowDirection = FlowDirection.RightToLeft,
-                Height = DpiProcessor.GetScaledValue(48, ScaleXY.Y),
-                Padding = DpiProcessor.GetScaledPadding(8, 8, 8, 8),
-            };
-            buttons.Controls.Add(this.btnClose);
-            buttons.Controls.Add(this.btnCancel);
-            buttons.Controls.Add(this.btnConvert);
+            var options = DialogLayout.NewOutputPanel(this.cboFormat, this.cboQuality, this.txtOutputDir, this.btnBrowse, this.btnOpenFolder, this.pgbTotal, this.lblStatus);
+            var buttons = DialogLayout.NewButtonRow(this.btnClose, this.btnCancel, this.btnConvert);
 
             this.Controls.Add(this.lvFiles);
             this.Controls.Add(top);
@@ -429,20 +408,6 @@ namespace Zenvitor.AudioRecorder.Forms
             this.Name = "ConvertorForm";
             this.ResumeLayout(false);
             UpdateButtons();
-        }
-
-        private static RoundButton2 NewButton(string name, EventHandler click)
-        {
-            var button = new RoundButton2() { Name = name, AutoWidth = false, Size = DpiProcessor.GetScaledSize(112, 28) };
-            button.Click += click;
-            return button;
-        }
-
-        private static FlowLayoutPanel NewRow(params Control[] controls)
-        {
-            var row = new FlowLayoutPanel() { AutoSize = true, WrapContents = false };
-            row.Controls.AddRange(controls);
-            return row;
         }
         #endregion
     }

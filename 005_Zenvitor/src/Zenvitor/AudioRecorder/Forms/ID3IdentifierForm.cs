@@ -267,24 +267,17 @@ namespace Zenvitor.AudioRecorder.Forms
                 BorderStyle = BorderStyle.FixedSingle,
             };
             this.lblStatus = new Label() { Name = "lblStatus", Dock = DockStyle.Bottom, Height = DpiProcessor.GetScaledValue(24, ScaleXY.Y), TextAlign = ContentAlignment.MiddleLeft };
-            this.btnAdd = NewButton("btnAdd", this.btnAdd_Click);
-            this.btnRemove = NewButton("btnRemove", this.btnRemove_Click);
-            this.btnIdentify = NewButton("btnIdentify", this.btnIdentify_Click);
+            this.btnAdd = DialogLayout.NewButton("btnAdd", this.btnAdd_Click);
+            this.btnRemove = DialogLayout.NewButton("btnRemove", this.btnRemove_Click);
+            this.btnIdentify = DialogLayout.NewButton("btnIdentify", this.btnIdentify_Click);
             this.btnIdentify.ColorStyle = RoundButton2.ColorStyles.Blue;
-            this.btnSave = NewButton("btnSave", this.btnSave_Click);
+            this.btnSave = DialogLayout.NewButton("btnSave", this.btnSave_Click);
             this.btnSave.ColorStyle = RoundButton2.ColorStyles.Blue;
-            this.btnClose = NewButton("btnClose", this.btnClose_Click);
+            this.btnClose = DialogLayout.NewButton("btnClose", this.btnClose_Click);
 
             var top = new FlowLayoutPanel() { Dock = DockStyle.Top, AutoSize = true, WrapContents = false };
             top.Controls.AddRange(new Control[] { this.btnAdd, this.btnRemove });
-            var buttons = new FlowLayoutPanel()
-            {
-                Dock = DockStyle.Bottom,
-                FlowDirection = FlowDirection.RightToLeft,
-                Height = DpiProcessor.GetScaledValue(48, ScaleXY.Y),
-                Padding = DpiProcessor.GetScaledPadding(8, 8, 8, 8),
-            };
-            buttons.Controls.AddRange(new Control[] { this.btnClose, this.btnSave, this.btnIdentify });
+            var buttons = DialogLayout.NewButtonRow(this.btnClose, this.btnSave, this.btnIdentify);
 
             this.Controls.Add(this.lvFiles);
             this.Controls.Add(this.picCover);
@@ -296,13 +289,6 @@ namespace Zenvitor.AudioRecorder.Forms
             this.Name = "ID3IdentifierForm";
             this.ResumeLayout(false);
             UpdateButtons();
-        }
-
-        private static RoundButton2 NewButton(string name, EventHandler click)
-        {
-            var button = new RoundButton2() { Name = name, AutoWidth = false, Size = DpiProcessor.GetScaledSize(112, 28) };
-            button.Click += click;
-            return button;
         }
         #endregion
     }

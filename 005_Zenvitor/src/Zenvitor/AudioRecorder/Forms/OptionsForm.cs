@@ -354,21 +354,21 @@ namespace Zenvitor.AudioRecorder.Forms
             this.tabs.TabPages.Add(NewPage("tabGeneral",
                 this.chkCheckUpdate, this.chkExitConfirm, this.chkCloseToTray, this.chkAutoRun,
                 new Label() { AutoSize = true, Text = Lang.Get("Hotkeys") },
-                NewRow(NewLabel(Lang.Get("Start")), this.txtHotkeyStart),
-                NewRow(NewLabel(Lang.Get("Stop")), this.txtHotkeyStop),
-                NewRow(NewLabel(Lang.Get("Pause")), this.txtHotkeyPause)));
+                DialogLayout.NewRow(NewLabel(Lang.Get("Start")), this.txtHotkeyStart),
+                DialogLayout.NewRow(NewLabel(Lang.Get("Stop")), this.txtHotkeyStop),
+                DialogLayout.NewRow(NewLabel(Lang.Get("Pause")), this.txtHotkeyPause)));
             this.tabs.TabPages.Add(NewPage("tabRecord",
                 new Label() { AutoSize = true, Text = Lang.Get("OutputDirectory") },
-                NewRow(this.txtRecOutputDir, btnBrowse),
-                NewRow(new Label() { AutoSize = true, Text = Lang.Get("Format") }, this.cboRecFormat,
+                DialogLayout.NewRow(this.txtRecOutputDir, btnBrowse),
+                DialogLayout.NewRow(new Label() { AutoSize = true, Text = Lang.Get("Format") }, this.cboRecFormat,
                        new Label() { AutoSize = true, Text = Lang.Get("AudioQuality") }, this.cboRecQuality),
-                NewRow(new Label() { AutoSize = true, Text = Lang.Get("Input") }, this.cboRecInput),
+                DialogLayout.NewRow(new Label() { AutoSize = true, Text = Lang.Get("Input") }, this.cboRecInput),
                 this.chkRecAutoOutputFile, this.chkRecBeepOnStart, this.chkRecSkipSilence,
-                NewRow(this.chkRecSplitByInterval, this.nudRecSplitInterval),
-                NewRow(this.chkRecSplitBySilence, this.nudRecSplitSilence),
-                NewRow(this.chkRecDeleteSmallFile, this.nudRecDeleteSmallFile),
+                DialogLayout.NewRow(this.chkRecSplitByInterval, this.nudRecSplitInterval),
+                DialogLayout.NewRow(this.chkRecSplitBySilence, this.nudRecSplitSilence),
+                DialogLayout.NewRow(this.chkRecDeleteSmallFile, this.nudRecDeleteSmallFile),
                 new Label() { AutoSize = true, Text = Lang.Get("DownloadOutputDirectory") },
-                NewRow(this.txtDownOutputDir, btnDownBrowse)));
+                DialogLayout.NewRow(this.txtDownOutputDir, btnDownBrowse)));
 
             this.btnOK = new RoundButton2() { Name = "btnOK", AutoWidth = false, Size = DpiProcessor.GetScaledSize(112, 28) };
             this.btnOK.ColorStyle = RoundButton2.ColorStyles.Blue;
@@ -416,13 +416,6 @@ namespace Zenvitor.AudioRecorder.Forms
             var page = new TabPage() { Name = name, BackColor = Color.White };
             page.Controls.Add(flow);
             return page;
-        }
-
-        private static FlowLayoutPanel NewRow(params Control[] controls)
-        {
-            var row = new FlowLayoutPanel() { AutoSize = true, WrapContents = false };
-            row.Controls.AddRange(controls);
-            return row;
         }
 
         #endregion
