@@ -4,7 +4,6 @@
  * on WAV files made here with ffmpeg.
  */
 using System;
-using System.Diagnostics;
 using System.Globalization;
 using System.IO;
 using System.Reflection;
@@ -44,25 +43,9 @@ namespace Zenvitor.AudioRecorder.Tests
         {
             string file = Path.Combine(Ui.Root, "editor", name);
             Directory.CreateDirectory(Path.GetDirectoryName(file));
-            Run("ffmpeg", string.Format(CultureInfo.InvariantCulture,
+            Media.Run("ffmpeg", string.Format(CultureInfo.InvariantCulture,
                 "-v error -y -f lavfi -i sine=frequency=440:duration={0} -ar {1} -ac {2} \"{3}\"", seconds, rate, channels, file));
             return file;
-        }
-
-        private static string Run(string program, string arguments)
-        {
-            var psi = new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardOutput = true };
-            using (Process p = Process.Start(psi))
-            {
-                string output = p.StandardOutput.ReadToEnd();
-                p.WaitForExit();
-                return output;
-            }
-        }
-
-        private static double Seconds(string file)
-        {
-            return double.Parse(Run("ffprobe", "-v error -show_entries format=duration -of csv=p=0 \"" + file + "\""), CultureInfo.InvariantCulture);
         }
 
         private static double Seconds(Control label)
@@ -268,14 +251,14 @@ namespace Zenvitor.AudioRecorder.Tests
             });
             string exported = Path.Combine(AppConfig.EditorOutputDir, "export.wav");
             Ui.WaitFor(() => form.FileObj.FullPath == exported && editor.State == enumEditorState.Idle ? "done" : null);
-            Assert.InRange(Seconds(exported), 1.99, 2.01);
+            Assert.InRange(Media.Seconds(exported), 1.99, 2.01);
 
             // The selection alone, in another format, as the form asks with the selection range.
             Drag(0, 0.5);
             string mp3 = Path.Combine(Ui.Root, "editor", "selection.mp3");
             Ui.Run(() => editor.Export("MP3", enumExportQuality.low, enumExportRange.Selection, mp3));
             Ui.WaitFor(() => editor.State == enumEditorState.Idle ? "done" : null);
-            Assert.InRange(Seconds(mp3), 0.95, 1.1);
+            Assert.InRange(Media.Seconds(mp3), 0.95, 1.1);
         }
 
         [Fact]

@@ -6,7 +6,6 @@
  */
 using System;
 using System.Diagnostics;
-using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -51,15 +50,6 @@ namespace Zenvitor.AudioRecorder.Tests
             }
             catch
             {
-            }
-        }
-
-        private static double Seconds(string file)
-        {
-            var psi = new ProcessStartInfo("ffprobe", "-v error -show_entries format=duration -of default=nw=1:nk=1 \"" + file + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
-            using (var p = Process.Start(psi))
-            {
-                return double.Parse(p.StandardOutput.ReadToEnd(), CultureInfo.InvariantCulture);
             }
         }
 
@@ -130,8 +120,8 @@ namespace Zenvitor.AudioRecorder.Tests
                 Assert.Equal(Lang.Get("RipCompleted"), Ui.WaitFor(() => Ui.Field<RoundButton2>(form, "btnCancel").Enabled ? null : Text(form, "lblStatus"), 120000));
 
                 Assert.Equal(new[] { "100%", "100%" }, Column(form, 3));
-                Assert.InRange(Seconds(Path.Combine(output, "Morning Sine.mp3")), 183, 185);
-                Assert.InRange(Seconds(Path.Combine(output, "Quiet Carrier.mp3")), 206, 208);
+                Assert.InRange(Media.Seconds(Path.Combine(output, "Morning Sine.mp3")), 183, 185);
+                Assert.InRange(Media.Seconds(Path.Combine(output, "Quiet Carrier.mp3")), 206, 208);
             }
             finally
             {

@@ -5,7 +5,6 @@
  */
 using System;
 using System.Diagnostics;
-using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -48,25 +47,8 @@ namespace Zenvitor.AudioRecorder.Tests
         private string Tone(string name, int seconds, int rate = 44100)
         {
             string file = Path.Combine(dir, name);
-            Ffmpeg("-v error -f lavfi -i sine=frequency=440:sample_rate=" + rate + ":duration=" + seconds + " -y \"" + file + "\"");
+            Media.Run("ffmpeg", "-v error -f lavfi -i sine=frequency=440:sample_rate=" + rate + ":duration=" + seconds + " -y \"" + file + "\"");
             return file;
-        }
-
-        private static void Ffmpeg(string args)
-        {
-            using (var p = Process.Start(new ProcessStartInfo("ffmpeg", args) { UseShellExecute = false }))
-            {
-                p.WaitForExit();
-            }
-        }
-
-        private static double Seconds(string file)
-        {
-            var psi = new ProcessStartInfo("ffprobe", "-v error -show_entries format=duration -of default=nw=1:nk=1 \"" + file + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
-            using (var p = Process.Start(psi))
-            {
-                return double.Parse(p.StandardOutput.ReadToEnd(), CultureInfo.InvariantCulture);
-            }
         }
 
         private static ConvertorForm OpenConverter()
@@ -117,12 +99,12 @@ namespace Zenvitor.AudioRecorder.Tests
 
                 Assert.Equal(Lang.Get("ConvertCompleted"), Convert(form, "MP3"));
                 Assert.Equal(new[] { "100%", "100%" }, Column(form, 3));
-                Assert.InRange(Seconds(Path.Combine(output, "a.mp3")), 2.5, 3.5);
-                Assert.InRange(Seconds(Path.Combine(output, "b.mp3")), 4.5, 5.5);
+                Assert.InRange(Media.Seconds(Path.Combine(output, "a.mp3")), 2.5, 3.5);
+                Assert.InRange(Media.Seconds(Path.Combine(output, "b.mp3")), 4.5, 5.5);
 
                 Assert.Equal(Lang.Get("ConvertCompleted"), Convert(form, "FLAC"));
-                Assert.InRange(Seconds(Path.Combine(output, "a.flac")), 2.5, 3.5);
-                Assert.InRange(Seconds(Path.Combine(output, "b.flac")), 4.5, 5.5);
+                Assert.InRange(Media.Seconds(Path.Combine(output, "a.flac")), 2.5, 3.5);
+                Assert.InRange(Media.Seconds(Path.Combine(output, "b.flac")), 4.5, 5.5);
             }
             finally
             {
@@ -207,8 +189,8 @@ namespace Zenvitor.AudioRecorder.Tests
 
                 string[] expected = { Path.Combine(output, "first.mp3"), Path.Combine(output, "second.mp3") };
                 Ui.WaitFor(() => File.Exists(library) && expected.All(File.ReadAllLines(library).Contains) ? "added" : null, 60000);
-                Assert.InRange(Seconds(expected[0]), 1.5, 2.5);
-                Assert.InRange(Seconds(expected[1]), 2.5, 3.5);
+                Assert.InRange(Media.Seconds(expected[0]), 1.5, 2.5);
+                Assert.InRange(Media.Seconds(expected[1]), 2.5, 3.5);
             }
             finally
             {

@@ -51,18 +51,6 @@ namespace Zenvitor.AudioRecorder.Tests
                 .FirstOrDefault(t => t.FullPath == file), timeoutMs);
         }
 
-        private static double Seconds(string file)
-        {
-            var probe = Process.Start(new ProcessStartInfo("ffprobe", "-v error -show_entries format=duration -of csv=p=0 \"" + file + "\"")
-            {
-                UseShellExecute = false,
-                RedirectStandardOutput = true,
-            });
-            string output = probe.StandardOutput.ReadToEnd();
-            probe.WaitForExit();
-            return double.Parse(output.Trim(), System.Globalization.CultureInfo.InvariantCulture);
-        }
-
         private static string NewFile(string name)
         {
             return Path.Combine(AppConfig.DownOutputDir, name + "-" + Guid.NewGuid().ToString("N").Substring(0, 6) + ".mp3");
@@ -111,7 +99,7 @@ namespace Zenvitor.AudioRecorder.Tests
             Track done = WaitDownloaded(file);
 
             Assert.Equal(AppConfig.DownOutputDir.TrimEnd('/'), Path.GetDirectoryName(file));
-            Assert.Equal(207, Seconds(file), 0);
+            Assert.Equal(207, Media.Seconds(file), 0);
             Assert.InRange(done.Duration, 206000, 208000);
         }
 
@@ -141,7 +129,7 @@ namespace Zenvitor.AudioRecorder.Tests
             // The tag is written just after the completed state; the length is read once it is in.
             Ui.WaitFor(() => Zenvitor.Utils.ID3.Tag.GetTag(tracks[1].FullPath, false)?.Performer == "The Squares" ? "tagged" : null, 10000);
             Ui.WaitFor(() => Zenvitor.Utils.ID3.Tag.GetTag(tracks[0].FullPath, false)?.Performer == "The Sines" ? "tagged" : null, 10000);
-            Assert.Equal(163, Seconds(WaitDownloaded(tracks[0].FullPath).FullPath), 0);
+            Assert.Equal(163, Media.Seconds(WaitDownloaded(tracks[0].FullPath).FullPath), 0);
         }
 
         [Fact]
@@ -159,7 +147,7 @@ namespace Zenvitor.AudioRecorder.Tests
 
             ClickOn("btnResume", dtrack);
             WaitDownloaded(dtrack.FullPath);
-            Assert.Equal(231, Seconds(dtrack.FullPath), 0);
+            Assert.Equal(231, Media.Seconds(dtrack.FullPath), 0);
         }
 
         [Fact]

@@ -7,7 +7,6 @@
  * afterwards, so the program's own count is not touched.
  */
 using System;
-using System.Diagnostics;
 using System.Drawing;
 using System.IO;
 using System.Linq;
@@ -46,17 +45,6 @@ namespace Zenvitor.AudioRecorder.Tests
             Directory.Delete(dir, true);
         }
 
-        private static string Run(string program, string args)
-        {
-            var psi = new ProcessStartInfo(program, args) { UseShellExecute = false, RedirectStandardOutput = true };
-            using (var p = Process.Start(psi))
-            {
-                string output = p.StandardOutput.ReadToEnd();
-                p.WaitForExit();
-                return output;
-            }
-        }
-
         /// <summary>A catalogue track fetched from the video stand-in and re-encoded, under the name.</summary>
         private string CatalogueTrack(string name)
         {
@@ -69,21 +57,21 @@ namespace Zenvitor.AudioRecorder.Tests
                 }
             }
             string file = Path.Combine(dir, name);
-            Run("ffmpeg", "-v error -y -i \"" + source + "\" -map_metadata -1 -ar 44100 -b:a 128k \"" + file + "\"");
+            Media.Run("ffmpeg", "-v error -y -i \"" + source + "\" -map_metadata -1 -ar 44100 -b:a 128k \"" + file + "\"");
             return file;
         }
 
         private string Tone(string name)
         {
             string file = Path.Combine(dir, name);
-            Run("ffmpeg", "-v error -y -f lavfi -i sine=frequency=440:duration=40 \"" + file + "\"");
+            Media.Run("ffmpeg", "-v error -y -f lavfi -i sine=frequency=440:duration=40 \"" + file + "\"");
             return file;
         }
 
         /// <summary>The format tags ffprobe reads, as "key=value" lines (keys in lower case).</summary>
         private static string[] Probe(string file)
         {
-            return Run("ffprobe", "-v error -show_entries format_tags:stream=codec_type -of default=nw=1 \"" + file + "\"")
+            return Media.Run("ffprobe", "-v error -show_entries format_tags:stream=codec_type -of default=nw=1 \"" + file + "\"")
                 .Split('\n').Select(l => l.Trim().Replace("TAG:", "").ToLowerInvariant()).ToArray();
         }
 

@@ -6,7 +6,6 @@
  * replay while Windows Media Player still reports the earlier stop).
  */
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Threading;
@@ -49,10 +48,7 @@ namespace Zenvitor.AudioRecorder.Tests
             {
                 Directory.CreateDirectory(Path.GetDirectoryName(file));
                 // Without the Xing frame, so the tag library reads the length right.
-                Process.Start(new ProcessStartInfo("ffmpeg", string.Format("-loglevel error -y -f lavfi -i sine=duration={0} {1} \"{2}\"", seconds, file.EndsWith(".mp3") ? "-write_xing 0" : "", file))
-                {
-                    UseShellExecute = false,
-                }).WaitForExit();
+                Media.Run("ffmpeg", string.Format("-loglevel error -y -f lavfi -i sine=duration={0} {1} \"{2}\"", seconds, file.EndsWith(".mp3") ? "-write_xing 0" : "", file));
             }
             return file;
         }

@@ -6,8 +6,6 @@
  * manual start shows the trial reminder first.
  */
 using System;
-using System.Diagnostics;
-using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
@@ -60,22 +58,9 @@ namespace Zenvitor.AudioRecorder.Tests
             get { return Ui.Field<IndexContent>(AudioRecorderForm.Instance, "contentIndex"); }
         }
 
-        private static double Seconds(string file)
-        {
-            var psi = new ProcessStartInfo("ffprobe", "-v error -show_entries format=duration -of default=nw=1:nk=1 \"" + file + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
-            using (var p = Process.Start(psi))
-            {
-                return double.Parse(p.StandardOutput.ReadToEnd(), CultureInfo.InvariantCulture);
-            }
-        }
-
         private static string Probe(string file, string entries)
         {
-            var psi = new ProcessStartInfo("ffprobe", "-v error -show_entries " + entries + " -of default=nw=1 \"" + file + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
-            using (var p = Process.Start(psi))
-            {
-                return p.StandardOutput.ReadToEnd();
-            }
+            return Media.Run("ffprobe", "-v error -show_entries " + entries + " -of default=nw=1 \"" + file + "\"");
         }
 
         /// <summary>The trial reminder of a manual start: waits for its countdown and evaluates.</summary>
@@ -124,7 +109,7 @@ namespace Zenvitor.AudioRecorder.Tests
             string file = Directory.GetFiles(folder).Single();
             Assert.Matches(@"^\d{8}_\d{6}\.mp3$", Path.GetFileName(file));
             Assert.Contains("format_name=mp3", Probe(file, "format=format_name"));
-            Assert.InRange(Seconds(file), 2.6, 3.6);
+            Assert.InRange(Media.Seconds(file), 2.6, 3.6);
         }
 
         [Fact]
@@ -196,7 +181,7 @@ namespace Zenvitor.AudioRecorder.Tests
             string first = Path.GetFileNameWithoutExtension(files[0]);
             Assert.Equal(first + "_2.wav", Path.GetFileName(files[1]));
             // Each part holds one tone and the silence that ended it.
-            Assert.InRange(Seconds(files[0]), 1.6, 2.2);
+            Assert.InRange(Media.Seconds(files[0]), 1.6, 2.2);
         }
 
         [Fact]
@@ -288,7 +273,7 @@ namespace Zenvitor.AudioRecorder.Tests
             writer.Close(false);
 
             Assert.Equal(new[] { "show.wav", "show_2.wav", "show_3.wav" }, writer.Files.Select(Path.GetFileName).ToArray());
-            Assert.Equal(new[] { 60.0, 60.0, 30.0 }, writer.Files.Select(f => Math.Round(Seconds(f), 1)).ToArray());
+            Assert.Equal(new[] { 60.0, 60.0, 30.0 }, writer.Files.Select(f => Math.Round(Media.Seconds(f), 1)).ToArray());
             Assert.Equal(150000, writer.Duration);
         }
 
@@ -300,7 +285,7 @@ namespace Zenvitor.AudioRecorder.Tests
             Feed(writer, 2, false);
             Feed(writer, 1, true);
             writer.Close(false);
-            Assert.Equal(2.0, Math.Round(Seconds(writer.Files.Single()), 1));
+            Assert.Equal(2.0, Math.Round(Media.Seconds(writer.Files.Single()), 1));
         }
 
         [Fact]
