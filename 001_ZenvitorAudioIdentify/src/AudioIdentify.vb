@@ -425,16 +425,20 @@ Public Class AudioIdentify
     End Function
 
     ''' <summary>
-    ''' Returns the response stream, or Nothing on any failure, including the 5 second timeout.
+    ''' Returns a copy of the response body, or Nothing on any failure, including the 5 second
+    ''' timeout. The response is released, so its connection serves the next request.
     ''' </summary>
     Private Shared Function GetStreamFromUrl(url As String) As IO.Stream
         Try
             Dim myHttpWebRequest As Net.HttpWebRequest = Net.HttpWebRequest.Create(url)
             myHttpWebRequest.Timeout = 5000
-            Dim myHttpWebResponse As Net.HttpWebResponse = myHttpWebRequest.GetResponse()
-            Dim stream As IO.Stream = myHttpWebResponse.GetResponseStream()
+            Using myHttpWebResponse As Net.HttpWebResponse = myHttpWebRequest.GetResponse()
+                Dim stream As New IO.MemoryStream()
+                myHttpWebResponse.GetResponseStream().CopyTo(stream)
+                stream.Position = 0
 
-            Return stream
+                Return stream
+            End Using
         Catch ex As Exception
 
         End Try

@@ -37,20 +37,21 @@ Public Class IdentifyTests
         Return Directory.GetFiles(Path.GetTempPath(), "*.wav").Except(m_tempWavs).ToArray()
     End Function
 
+    ''' <summary>Three in a row: each cover's response is released, so the third finds its cover too.</summary>
     <Fact>
-    Public Sub IdentifiesACatalogueTrackWithItsCover()
-        Dim song = m_server.Download("http://video.example/media/t05.mp3", Path.Combine(m_dir, "song.mp3"))
+    Public Sub IdentifiesCatalogueTracksEachWithItsCover()
+        Dim tags = {"t05", "t06", "t04"}.Select(Function(id) AudioIdentify.GetTag(m_server.Download("http://video.example/media/" & id & ".mp3", Path.Combine(m_dir, id & ".mp3")), True)).ToArray()
 
-        Dim tag = AudioIdentify.GetTag(song, True)
-
+        Dim tag = tags(0)
         Assert.NotNull(tag)
         Assert.Equal("Odd Harmonics", tag.Title)
         Assert.Equal("The Squares", tag.AlbumArtist)
         Assert.Equal("The Squares", tag.Performer)
         Assert.Equal("Duty Cycle", tag.Album)
         Assert.Equal("rock", tag.Genre)
-        Assert.Equal(300, tag.Pictures.Single().Width)
-        Assert.Equal(1, AudioIdentify.IdentifiedCount())
+        Assert.Equal({"Odd Harmonics", "Clipping Point", "Hard Edges"}, tags.Select(Function(t) t.Title))
+        Assert.All(tags, Sub(t) Assert.Equal(300, t.Pictures.Single().Width))
+        Assert.Equal(3, AudioIdentify.IdentifiedCount())
         Assert.Empty(LeftWavs())
     End Sub
 
