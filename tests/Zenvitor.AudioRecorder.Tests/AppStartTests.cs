@@ -63,6 +63,8 @@ namespace Zenvitor.AudioRecorder.Tests
                     Assert.Equal(new[] { pair.Value }, pages.Values.Where(n => Ui.Field<BaseContent>(form, n).Visible).ToArray());
                     Assert.Equal(pair.Key != ContentType.Index, Ui.Field<PanelEx>(form, "pnlPlayer").Visible);
                 }
+                // The audio/text tab names the only page it holds, text to audio.
+                Assert.Equal(Zenvitor.CommUtilities.Lang.Get("TextToAudio"), Ui.Field<NavigationItem>(form, "niAudioText").CustomText);
                 AudioRecorderForm.ShowContent(ContentType.Index);
             });
         }

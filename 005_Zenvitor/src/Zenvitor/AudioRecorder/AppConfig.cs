@@ -112,9 +112,10 @@ namespace Zenvitor.AudioRecorder
         public static string ConvertOutputDir { get { return Get(FileDirectoryProcessor.DefaultConvertOutputDir); } set { Set(value); } }
         public static string TextToAudioOutputDir { get { return Get(FileDirectoryProcessor.DefaultTextToAudioOutputDir); } set { Set(value); } }
         /// <summary>
-        /// 0 shows audio to text first on the AudioText page, any other value text to audio.
+        /// 0 shows audio to text first on the AudioText page, any other value text to audio, the
+        /// default, since the page holds the text-to-audio panel only.
         /// </summary>
-        public static int TextToAudioShowIndex { get { return GetInt(0); } set { SetInt(value); } }
+        public static int TextToAudioShowIndex { get { return GetInt(1); } set { SetInt(value); } }
         #endregion
 
         public static void RegisterPropertyChangedHanler(PropertyChangedEventHandler handler)
