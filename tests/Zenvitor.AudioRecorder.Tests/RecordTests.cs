@@ -185,29 +185,24 @@ namespace Zenvitor.AudioRecorder.Tests
         }
 
         [Fact]
-        public void HotkeyMessagesPauseAndStopTheRecording()
+        public void HotkeysStartPauseAndStopTheRecording()
         {
-            // The user32 stand-in registers the keys but cannot post WM_HOTKEY under Mono (no global
-            // keyboard hook), so the message is handed to HandleMessages as WndProc would.
-            var handlers = (System.Collections.Generic.Dictionary<int, HotKeyHandler>)typeof(HotkeyProcessor)
-                .GetField("keyHandlers", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic).GetValue(null);
-            int pause = handlers.Single(h => h.Value.Method.Name == "PauseOrResume").Key;
-            int stop = handlers.Single(h => h.Value.Method.Name == "Stop").Key;
-
-            Assert.True(Ui.Run(() => StartWav()));
-            Ui.Run(() => Hotkey(pause));
-            Assert.Equal(enumRecState.Paused, Rec.Status);
-            Ui.Run(() => Hotkey(pause));
-            Assert.Equal(enumRecState.Rec, Rec.Status);
-            Ui.Run(() => Hotkey(stop));
+            // The default keys, pressed on the test's display; the user32 stand-in delivers WM_HOTKEY.
+            Press("ctrl+alt+r");
+            PassTrialReminder();
+            Ui.WaitFor(() => Rec.Status == enumRecState.Rec ? "recording" : null);
+            Press("ctrl+alt+p");
+            Ui.WaitFor(() => Rec.Status == enumRecState.Paused ? "paused" : null);
+            Press("ctrl+alt+p");
+            Ui.WaitFor(() => Rec.Status == enumRecState.Rec ? "recording" : null);
+            Press("ctrl+alt+s");
             WaitStopped();
             Assert.Single(Directory.GetFiles(folder));
         }
 
-        private static void Hotkey(int id)
+        private static void Press(string keys)
         {
-            Message m = Message.Create(AudioRecorderForm.Instance.Handle, 0x0312, (IntPtr)id, IntPtr.Zero);
-            Assert.True(HotkeyProcessor.HandleMessages(ref m));
+            Media.Run("xdotool", "key " + keys);
         }
 
         [Fact]
