@@ -75,8 +75,13 @@ namespace Zenvitor.AudioRecorder.Tests
             task.RepeatEnabled = true;
             task.RepeatStopCount = 2;
             Assert.True(Ui.Run(() => ScheduleTaskProcessor.AddTask(task)));
-            Ui.WaitFor(() => task.Status == ScheduledTask.TaskStatus.Running ? "running" : null, 6000);
+            // The open dialog shows the task recording, then done, as the processor tells it.
+            var form = Open();
+            Ui.WaitFor(() => Status(form, task) == PlaybackTests.Lang("ScheduleStatusRunning") ? "running" : null, 6000);
             Ui.WaitFor(() => task.Status == ScheduledTask.TaskStatus.Stopped && !RecordProcessor.IsRecording ? "done" : null);
+            Ui.WaitFor(() => Status(form, task) == PlaybackTests.Lang("ScheduleStatusStopped") ? "shown" : null);
+            Ui.Run(() => form.Close());
+            Ui.WaitClosed<ScheduleForm>();
 
             string[] files = FilesOf(task);
             Assert.Equal(2, files.Length);
@@ -228,6 +233,11 @@ namespace Zenvitor.AudioRecorder.Tests
             });
         }
 
+        private static string Status(ScheduleForm form, ScheduledTask task)
+        {
+            return Ui.Run(() => Ui.Field<ListView>(form, "lvTasks").Items.Cast<ListViewItem>().Single(i => i.Text == task.Name).SubItems[6].Text);
+        }
+
         [Fact]
         public void FormAddsEditsAndRemovesTasksAndRefusesBadInput()
         {
@@ -266,17 +276,25 @@ namespace Zenvitor.AudioRecorder.Tests
             Assert.False(task.Daily);
             Assert.Equal(at.AddTicks(-(at.Ticks % TimeSpan.TicksPerSecond)), task.StartTime);
 
+            // What is typed stays while the dialog shows the states, for Edit and for Add.
             Select(form, taskName);
             Ui.Run(() =>
             {
                 Ui.Field<RadioButton>(form, "rbDaily").Checked = true;
                 Ui.Field<NumericUpDown>(form, "nudDuration").Value = 120;
-                Ui.Field<Button>(form, "btnEdit").PerformClick();
             });
+            Thread.Sleep(1500);
+            Ui.Run(() => Ui.Field<Button>(form, "btnEdit").PerformClick());
             task = ScheduleTaskProcessor.GetTask(taskName);
             Assert.Equal(120, task.Duration);
             Assert.True(task.Daily);
             Assert.Equal(7, task.DaysOn.Count);
+
+            Select(form, taskName);
+            Ui.Run(() => name.Text = "Copy " + taskName);
+            Thread.Sleep(1500);
+            Ui.Run(() => Ui.Field<Button>(form, "btnAdd").PerformClick());
+            Assert.Equal(120, ScheduleTaskProcessor.GetTask("Copy " + taskName).Duration);
 
             Select(form, taskName);
             Ui.Run(() => Ui.Field<Button>(form, "btnRemove").PerformClick());

@@ -5,7 +5,8 @@
  * finished. Selecting a task fills the fields; Add adds the fields as a new task, Edit replaces
  * the selected task with them, Remove deletes it and Stop ends its run. The fields are checked
  * before a task is added or changed (a name, unique, and a future start for a one-off task), and
- * a refusal is shown under them. The list refreshes every second to show each task's status.
+ * a refusal is shown under them. While it is open the dialog observes ScheduleTaskProcessor and
+ * updates each row's status in place when the processor reports a change.
  */
 using System;
 using System.Drawing;
@@ -17,7 +18,7 @@ using Zenvitor.CommUtilities;
 
 namespace Zenvitor.AudioRecorder.Forms
 {
-    public class ScheduleForm : PopupFrameForm
+    public class ScheduleForm : PopupFrameForm, ScheduleTaskProcessor.IScheduleTaskNotifyObserver
     {
         private static log4net.ILog log = log4net.LogManager.GetLogger(typeof(ScheduleForm));
         private static ScheduleForm showingInstance = null;
@@ -37,7 +38,6 @@ namespace Zenvitor.AudioRecorder.Forms
         private Button btnEdit;
         private Button btnRemove;
         private Button btnStop;
-        private Timer refreshTimer;
 
         /// <summary>
         /// Opens the dialog modal to owner when owner is shown, else centred on the screen. A
@@ -79,7 +79,7 @@ namespace Zenvitor.AudioRecorder.Forms
             this.Text = Lang.Get("ScheduleTaskTitle");
             ClearFields();
             RefreshList();
-            this.refreshTimer.Start();
+            ScheduleTaskProcessor.AttacthObserver(this);
         }
 
         #region events
@@ -162,8 +162,23 @@ namespace Zenvitor.AudioRecorder.Forms
 
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
-            this.refreshTimer.Stop();
+            ScheduleTaskProcessor.DetacthObserver(this);
             base.OnFormClosed(e);
+        }
+
+        /// <summary>
+        /// A task started, ended or came nearer: the status column of every row is written again
+        /// on the dialog's thread, leaving the selection and the fields as they are.
+        /// </summary>
+        public void OnScheduleTaskNotify(bool running, bool coming, string taskName, int countDown)
+        {
+            SafeInvokeCallback(() =>
+            {
+                foreach (ListViewItem item in this.lvTasks.Items)
+                {
+                    item.SubItems[6].Text = Lang.Get("ScheduleStatus" + ((ScheduledTask)item.Tag).Status.ToString());
+                }
+            });
         }
 
         #endregion
@@ -290,7 +305,6 @@ namespace Zenvitor.AudioRecorder.Forms
             this.btnEdit = new Button();
             this.btnRemove = new Button();
             this.btnStop = new Button();
-            this.refreshTimer = new Timer();
             this.SuspendLayout();
 
             this.lvTasks.Name = "lvTasks";
@@ -363,9 +377,6 @@ namespace Zenvitor.AudioRecorder.Forms
             AddField(fields, "ScheduleRepeat", Row(this.chkRepeat, this.nudRepeatCount, new Label() { Text = Lang.Get("ScheduleTimes"), AutoSize = true }, this.chkStopManually));
             AddField(fields, "", this.chkShutdown);
 
-            this.refreshTimer.Interval = 1000;
-            this.refreshTimer.Tick += (s, e) => RefreshList();
-
             this.Controls.Add(this.lvTasks);
             this.Controls.Add(fields);
             this.Controls.Add(buttons);
@@ -384,15 +395,6 @@ namespace Zenvitor.AudioRecorder.Forms
             var row = new FlowLayoutPanel() { AutoSize = true, WrapContents = false, Margin = Padding.Empty };
             row.Controls.AddRange(controls);
             return row;
-        }
-
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing)
-            {
-                this.refreshTimer.Dispose();
-            }
-            base.Dispose(disposing);
         }
 
         #endregion
