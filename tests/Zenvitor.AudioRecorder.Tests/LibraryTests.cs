@@ -195,6 +195,59 @@ namespace Zenvitor.AudioRecorder.Tests
             Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
         }
 
+        /// <summary>Picks the mode in the player bar's play-mode popup.</summary>
+        private static void ChoosePlayMode(PlayMode mode)
+        {
+            var bar = Ui.Field<PlayerControl>(AudioRecorderForm.Instance, "playerCtrl");
+            Ui.Run(() => Ui.Click(Ui.Field<RoundButton2>(bar, "btnPlayMode")));
+            var popup = Ui.WaitForForm<PlayingModeForm>();
+            Ui.Run(() => popup.Controls.Cast<Control>().SelectMany(c => c.Controls.Cast<Control>()).OfType<RadioButton>()
+                .Single(r => r.Text == PlaybackTests.Lang("PlayMode" + mode)).PerformClick());
+            Ui.WaitClosed<PlayingModeForm>();
+            Assert.Contains("PlayMode=" + (int)mode, File.ReadAllLines(AppConfig.ConfigFile));
+        }
+
+        private string Playing()
+        {
+            return PlayerProcessor.PlayingTrack != null && Player.Status == enumPlayerState.STATE_PLAYING ? PlayerProcessor.PlayingTrack.FileName : null;
+        }
+
+        [Fact]
+        public void PlayModesDecideWhatPlaysAfterATrackEnds()
+        {
+            MakePlaylistOfTwo(-1);
+            Assert.True(Ui.Run(() => page.AddFiles(new[] { Copy(PlaybackTests.Tone("one.mp3", 1), "one.mp3") })));
+            int started = 0;
+            Player.onPlayStateChangedEventHandler count = (state, code, text) => started += state == enumPlayerState.STATE_PLAYING ? 1 : 0;
+            Player.onPlayStateChanged += count;
+            try
+            {
+                ChoosePlayMode(PlayMode.InOrder);
+                Select(1);
+                Ui.Run(() => Ui.Click(Ui.Field<RoundButton2>(page, "btnPlay")));
+                Ui.WaitFor(() => Playing() == "one.mp3" ? "next" : null, 8000);
+                Ui.WaitFor(() => PlayerProcessor.PlayingTrack == null ? "stopped after the last" : null, 8000);
+
+                ChoosePlayMode(PlayMode.RepeatAll);
+                Select(2);
+                Ui.Run(() => Ui.Click(Ui.Field<RoundButton2>(page, "btnPlay")));
+                Ui.WaitFor(() => Playing() == "two.mp3" ? "first after the last" : null, 8000);
+
+                ChoosePlayMode(PlayMode.RepeatOne);
+                string same = Ui.WaitFor(() => Playing(), 8000);
+                started = 0;
+                Ui.WaitFor(() => started >= 1 && Playing() == same ? "again" : null, 8000);
+
+                ChoosePlayMode(PlayMode.Shuffle);
+                Ui.WaitFor(() => Playing() != null && Playing() != same ? "another" : null, 8000);
+            }
+            finally
+            {
+                Player.onPlayStateChanged -= count;
+                AppConfig.PlayMode = PlayMode.InOrder;
+            }
+        }
+
         [Fact]
         public void OpenFolderShowsTheTracksFolder()
         {

@@ -118,6 +118,11 @@ namespace Zenvitor.AudioRecorder
         public static int TextToAudioShowIndex { get { return GetInt(1); } set { SetInt(value); } }
         #endregion
 
+        /// <summary>
+        /// What the player plays after a track ended by itself, chosen in the play-mode popup.
+        /// </summary>
+        public static PlayMode PlayMode { get { return (PlayMode)GetInt(0); } set { SetInt((int)value); } }
+
         public static void RegisterPropertyChangedHanler(PropertyChangedEventHandler handler)
         {
             propertyChangedHandlers += handler;

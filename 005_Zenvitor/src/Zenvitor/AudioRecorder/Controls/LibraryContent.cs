@@ -122,6 +122,11 @@ namespace Zenvitor.AudioRecorder.Controls
             get { return CurrentIndex >= 0 ? this.tracks.GetTrack(CurrentIndex + 1) as IPlayItem : null; }
         }
 
+        public IPlayItem[] PlayItems
+        {
+            get { return Tracks.ToArray(); }
+        }
+
         #endregion
 
         #region jobs

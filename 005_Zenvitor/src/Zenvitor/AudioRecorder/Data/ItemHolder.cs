@@ -26,6 +26,14 @@ namespace Zenvitor.AudioRecorder.Data
         {
             get;
         }
+
+        /// <summary>
+        /// Every item of the list in its order, for the play modes that go past the neighbours.
+        /// </summary>
+        IPlayItem[] PlayItems
+        {
+            get;
+        }
     }
 
     public enum SpecialPlayItem

@@ -6,11 +6,13 @@
  * has its playable URL resolved on a background thread. All player calls go through CallUiStop and
  * CallUiPlay, which hand the call to UIPlayExecuter when one is set and call Player directly
  * otherwise. Initialize calls Player.Init and hooks the state callback, which clears the current
- * item when playback stops or ends. The state is static and shared between the caller's thread and
+ * item when playback stops or ends, or plays the item AppConfig.PlayMode names after a track that
+ * ended by itself. The state is static and shared between the caller's thread and
  * the worker threads, so the track lookup rechecks the current item before it plays anything.
  */
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using System.Threading;
@@ -27,6 +29,18 @@ using Zenvitor.Radio;
 
 namespace Zenvitor.AudioRecorder.Processors
 {
+    /// <summary>
+    /// What plays after a track ended by itself: the next item and nothing after the last, the
+    /// first again after the last, the same item again, or another item at random.
+    /// </summary>
+    public enum PlayMode
+    {
+        InOrder,
+        RepeatAll,
+        RepeatOne,
+        Shuffle,
+    }
+
     /// <summary>
     /// Static, so there is one current item, one set of flags and one set of events for the whole
     /// process.
@@ -106,6 +120,18 @@ namespace Zenvitor.AudioRecorder.Processors
         /// Cache for GetBrowingFilter; an empty string means the filter has not been built yet.
         /// </summary>
         private static string browseFileFilter = "";
+
+        /// <summary>
+        /// True while CallUiStop runs, so the callback can tell a stop from the end of a track.
+        /// </summary>
+        private static bool stopping = false;
+
+        /// <summary>
+        /// The state the player reported last before the one being handled.
+        /// </summary>
+        private static enumPlayerState lastState = enumPlayerState.STATE_NONE;
+
+        private static Random random = new Random();
 
         #endregion
 
@@ -340,14 +366,55 @@ namespace Zenvitor.AudioRecorder.Processors
         // Player state changed callback
         private static void onPlayStateChanged(enumPlayerState state, enumPlayerErrorCode errCode, string errDesc)
         {
+            // A stop that follows playing and isn't CallUiStop's is the end of the track.
+            bool ended = !stopping && lastState == enumPlayerState.STATE_PLAYING;
+            lastState = state;
             // Any other state leaves the current item unchanged.
             switch (state)
             {
                 case enumPlayerState.STATE_STOPPED:
                 case enumPlayerState.STATE_NONE:
+                    IPlayItem next = ended ? GetNextPlayItem() : null;
+                    if (next != null)
+                    {
+                        Play(next);
+                        break;
+                    }
                     // reset the playing current item when is playing finished
                     SetPlayingItem(null, null, null);
                     break;
+            }
+        }
+
+        /// <summary>
+        /// The item of PlayItemHolder that follows the ended track as AppConfig.PlayMode says, or
+        /// null when the track isn't the holder's current item or nothing follows it.
+        /// </summary>
+        private static IPlayItem GetNextPlayItem()
+        {
+            IPlayItemHolder holder = PlayItemHolder;
+            if (holder == null || PlayingTrack == null || holder.CurrentPlayItem != (IPlayItem)PlayingTrack)
+            {
+                return null;
+            }
+            IPlayItem[] items = holder.PlayItems;
+            switch (AppConfig.PlayMode)
+            {
+                case PlayMode.RepeatAll:
+                    return holder.NextPlayItem ?? items.FirstOrDefault();
+                case PlayMode.RepeatOne:
+                    return holder.CurrentPlayItem;
+                case PlayMode.Shuffle:
+                    // Any item but the current one; a list of one plays it again.
+                    if (items.Length < 2)
+                    {
+                        return holder.CurrentPlayItem;
+                    }
+                    int current = Array.IndexOf(items, holder.CurrentPlayItem);
+                    int i = random.Next(items.Length - 1);
+                    return items[i >= current ? i + 1 : i];
+                default:
+                    return holder.NextPlayItem;
             }
         }
         #endregion 
@@ -472,6 +539,7 @@ namespace Zenvitor.AudioRecorder.Processors
         /// </summary>
         private static void CallUiStop()
         {
+            stopping = true;
             // Without an executer, Player is called directly on the current thread.
             if (UIPlayExecuter == null)
             {
@@ -504,6 +572,7 @@ namespace Zenvitor.AudioRecorder.Processors
                 // thread runs it.
                 UIPlayExecuter.SafeInvokeCallback(callback); // safe call in UI thread
             }
+            stopping = false;
         }
 
         /// <summary>
