@@ -58,8 +58,13 @@ Public Class Downloader
     Dim m_stopWatch As New Stopwatch
     Dim m_timer As New System.Timers.Timer()
     Dim m_thread As System.Threading.Thread
+    Dim m_converter As Converter = Nothing
 
     Private Shared m_supportedSites As String() = Nothing
+    ''' <summary>
+    ''' The downloads of this run that have started; their output files are taken for the others.
+    ''' </summary>
+    Private Shared m_started As New List(Of Downloader)
     Dim m_stopped As Boolean = False
     Dim m_speed As Double = 0
     Dim m_totalBytes As Long = 0
@@ -366,6 +371,16 @@ Public Class Downloader
         End If
         Dim enableVideoCache As Boolean = True
         m_stopped = False
+        ' A planned file that exists, or that another download of this run makes, is numbered on
+        ' (e.g. "song (1).mp3"), and its temp file follows the new name.
+        SyncLock m_started
+            Dim planned As String = OutputFile, n As Integer = 0
+            While Not String.IsNullOrEmpty(planned) AndAlso (File.Exists(OutputFile) OrElse m_started.Exists(Function(d) d IsNot Me AndAlso d.OutputFile = OutputFile))
+                n += 1
+                m_eventArgs.OutputFile = Path.Combine(Path.GetDirectoryName(planned), String.Format("{0} ({1}){2}", Path.GetFileNameWithoutExtension(planned), n, Path.GetExtension(planned)))
+            End While
+            If Not m_started.Contains(Me) Then m_started.Add(Me)
+        End SyncLock
         Try
             ' Up to four attempts (0 to 3). Continue For moves to the next attempt, and a
             ' completed state ends the thread early.
@@ -426,6 +441,7 @@ Public Class Downloader
                 enableVideoCache = False
                 If item Is Nothing Then
                     Log("Fetching media info... Nothing, try it again...", enumLogType.LOG_WARNING)
+                    If m_fileStream IsNot Nothing Then m_fileStream.Close()
                     Continue For
                 End If
                 m_eventArgs.Title = item.Title
@@ -547,6 +563,8 @@ Public Class Downloader
                         End If
                     End While
                     responseStream.Close()
+                    ' The converter reads the temp file, so what the stream still buffers is written first.
+                    m_fileStream.Flush()
 
                     ' After a completed read the attempt loop ends whether conversion succeeds or
                     ' fails. Conversion errors are never retried.
@@ -561,13 +579,14 @@ Public Class Downloader
                             If File.Exists(TempFile) Then
                                 ChangeState(enumDownloadState.STATE_PROCESSING)
                                 Dim fileConverter As New Converter(TempFile, m_eventArgs.OutputFile, OutputFormat, OutputQuality, "")
+                                m_converter = fileConverter
                                 AddHandler fileConverter.onConvertStateChanged, AddressOf _onConvertStateChanged
                                 AddHandler fileConverter.onConvertProgressChanged, AddressOf _onConvertProgressChanged
                                 Log(String.Format("Processing downloaded file: {0}, {1}", OutputFormat, OutputQuality.ToString()))
                                 fileConverter.StartConvert(True, False)
-                                '' '' '' add id3tag
+                                '' '' '' add id3tag (not when a pause stopped the converter)
                                 Try
-                                    If File.Exists(m_eventArgs.OutputFile) Then
+                                    If Not m_stopped AndAlso File.Exists(m_eventArgs.OutputFile) Then
                                         Dim tag3 As New Zenvitor.Utils.ID3.ID3Tag()
                                         ' An empty title tag falls back to the output file name
                                         ' without extension.
@@ -623,6 +642,9 @@ Public Class Downloader
             Next
         Catch ex As Exception
             Log(ex.ToString(), enumLogType.LOG_ERROR)
+        Finally
+            ' Also after a pause, which aborts the thread anywhere in an attempt.
+            If m_fileStream IsNot Nothing Then m_fileStream.Close()
         End Try
         ' Every attempt failed before the download began (no media info, no response, a bad URL).
         If Not m_stopped AndAlso m_eventArgs.State = enumDownloadState.STATE_CONNECTION Then
@@ -634,7 +656,8 @@ Public Class Downloader
     Private Sub _onConvertStateChanged(sender As Converter, e As ConverterEventArgs)
         Select Case e.State
             Case enumConvertState.STATE_ERROR
-                ChangeState(enumDownloadState.STATE_ERROR)
+                ' A converter stopped by PauseDownload ends in an error that isn't one.
+                If Not m_stopped Then ChangeState(enumDownloadState.STATE_ERROR)
             Case enumConvertState.STATE_COMPLETED
                 '' delete temp file
                 Try
@@ -659,13 +682,18 @@ Public Class Downloader
 
     ''' <summary>
     ''' The flag is set before Abort so the worker's catch blocks don't report the abort as an error
-    ''' state. The temp file stays on disk for ResumeDownload.
+    ''' state. The temp file stays on disk for ResumeDownload; a conversion under way is stopped and
+    ''' its unfinished output removed.
     ''' </summary>
     Public Sub PauseDownload()
         Try
             If Not m_thread Is Nothing Then
                 m_stopped = True
                 m_thread.Abort()
+                If m_eventArgs.State = enumDownloadState.STATE_PROCESSING AndAlso m_converter IsNot Nothing Then
+                    m_converter.StopConvert()
+                    File.Delete(OutputFile)
+                End If
                 ChangeState(enumDownloadState.STATE_PAUSED)
                 Log("# Paused #")
             End If

@@ -151,6 +151,47 @@ namespace Zenvitor.AudioRecorder.Tests
         }
 
         [Fact]
+        public void PauseWhileConvertingStopsItAndResumeFinishesOnce()
+        {
+            var dtrack = new DownTrack(Site + "t09", NewFile("converting"));
+            DownloadProcessor.AddToDownload(dtrack, true);
+            Ui.WaitFor(() => dtrack.DownloadState == enumDownloadState.STATE_PROCESSING && dtrack.ConvertProcess > 0 ? "converting" : null, 60000);
+
+            ClickOn("btnPause", dtrack);
+            Thread.Sleep(3000);
+            Assert.Equal(enumDownloadState.STATE_PAUSED, dtrack.DownloadState);
+            Assert.False(File.Exists(dtrack.FullPath));
+            Assert.DoesNotContain("Write ID3 Tag", dtrack.LogText);
+
+            ClickOn("btnResume", dtrack);
+            WaitDownloaded(dtrack.FullPath);
+            Assert.Equal(242, Media.Seconds(dtrack.FullPath), 0);
+            Assert.Single(Directory.GetFiles(AppConfig.DownOutputDir, Path.GetFileNameWithoutExtension(dtrack.FullPath) + "*"));
+        }
+
+        /// <summary>A file of the track's name is there already, and the track is downloaded twice.</summary>
+        [Fact]
+        public void ATakenNameGetsTheDownloadersFreeName()
+        {
+            string taken = Path.Combine(AppConfig.DownOutputDir, "Clipping Point.mp3");
+            Media.Run("ffmpeg", "-loglevel error -y -f lavfi -i sine=duration=2 \"" + taken + "\"");
+            var item = new TrackItem { GUID = Guid.NewGuid().ToString(), ArtistName = "The Squares", TrackName = "Clipping Point", AlbumName = "Duty Cycle", Duration = 176 };
+            var tracks = new[] { new DownTrack(item), new DownTrack(item) };
+            foreach (var t in tracks)
+            {
+                DownloadProcessor.AddToDownload(t, true);
+            }
+
+            Ui.WaitFor(() => tracks.All(t => t.DownloadState == enumDownloadState.STATE_COMPLETED) ? "done" : null, 60000);
+            Assert.Equal(new[] { "Clipping Point (1).mp3", "Clipping Point (2).mp3" }, tracks.Select(t => Path.GetFileName(t.FullPath)));
+            foreach (var t in tracks)
+            {
+                Assert.Equal(176, Media.Seconds(WaitDownloaded(t.FullPath).FullPath), 0);
+            }
+            Assert.Equal(2, Media.Seconds(taken), 0);
+        }
+
+        [Fact]
         public void ABadAddressFailsWithItsLog()
         {
             var dtrack = new DownTrack(Site + "nosuchvideo", NewFile("bad"));
@@ -159,6 +200,8 @@ namespace Zenvitor.AudioRecorder.Tests
             Ui.WaitFor(() => dtrack.DownloadState == enumDownloadState.STATE_ERROR ? "failed" : null, 60000);
 
             Assert.Contains("RETRY 3", dtrack.LogText);
+            // Each try closes the temp file, so the next one opens it again.
+            Assert.DoesNotContain("Sharing violation", dtrack.LogText);
             Assert.Contains("STATE_ERROR", dtrack.LogText);
             Assert.Equal(DataGridViewProcessCell.CellStatus.Failed, Ui.Run(() =>
                 ((DataGridViewProcessCell)Grid("gridDownloading").Rows.Cast<DataGridViewRow>().Single(r => r.Tag == dtrack).Cells[2]).Status));
