@@ -132,41 +132,41 @@ namespace Zenvitor.AudioRecorder.Tests
             Assert.Equal(163, Media.Seconds(WaitDownloaded(tracks[0].FullPath).FullPath), 0);
         }
 
-        [Fact]
-        public void PauseHoldsADownloadAndResumeFinishesIt()
+        /// <summary>
+        /// Pauses the track once pauseWhen holds, checks that it stays paused with no file, resumes it
+        /// and checks the one whole file; gives the log as it was while paused.
+        /// </summary>
+        private string PauseAndResume(string video, int seconds, Func<DownTrack, bool> pauseWhen, int timeoutMs)
         {
-            var dtrack = new DownTrack(Site + "t04", NewFile("paused"));
+            var dtrack = new DownTrack(Site + video, NewFile("paused"));
             DownloadProcessor.AddToDownload(dtrack, true);
-            Ui.WaitFor(() => dtrack.DownloadState == enumDownloadState.STATE_CONNECTION ? "started" : null);
+            Ui.WaitFor(() => pauseWhen(dtrack) ? "pause now" : null, timeoutMs);
 
             ClickOn("btnPause", dtrack);
             Thread.Sleep(3000);
             Assert.Equal(enumDownloadState.STATE_PAUSED, dtrack.DownloadState);
             Assert.False(File.Exists(dtrack.FullPath));
-            Assert.Contains("# Paused #", dtrack.LogText);
+            string pausedLog = dtrack.LogText;
+            Assert.Contains("# Paused #", pausedLog);
 
             ClickOn("btnResume", dtrack);
             WaitDownloaded(dtrack.FullPath);
-            Assert.Equal(231, Media.Seconds(dtrack.FullPath), 0);
+            Assert.Equal(seconds, Media.Seconds(dtrack.FullPath), 0);
+            Assert.Single(Directory.GetFiles(AppConfig.DownOutputDir, Path.GetFileNameWithoutExtension(dtrack.FullPath) + "*"));
+            return pausedLog;
+        }
+
+        [Fact]
+        public void PauseHoldsADownloadAndResumeFinishesIt()
+        {
+            PauseAndResume("t04", 231, t => t.DownloadState == enumDownloadState.STATE_CONNECTION, 15000);
         }
 
         [Fact]
         public void PauseWhileConvertingStopsItAndResumeFinishesOnce()
         {
-            var dtrack = new DownTrack(Site + "t09", NewFile("converting"));
-            DownloadProcessor.AddToDownload(dtrack, true);
-            Ui.WaitFor(() => dtrack.DownloadState == enumDownloadState.STATE_PROCESSING && dtrack.ConvertProcess > 0 ? "converting" : null, 60000);
-
-            ClickOn("btnPause", dtrack);
-            Thread.Sleep(3000);
-            Assert.Equal(enumDownloadState.STATE_PAUSED, dtrack.DownloadState);
-            Assert.False(File.Exists(dtrack.FullPath));
-            Assert.DoesNotContain("Write ID3 Tag", dtrack.LogText);
-
-            ClickOn("btnResume", dtrack);
-            WaitDownloaded(dtrack.FullPath);
-            Assert.Equal(242, Media.Seconds(dtrack.FullPath), 0);
-            Assert.Single(Directory.GetFiles(AppConfig.DownOutputDir, Path.GetFileNameWithoutExtension(dtrack.FullPath) + "*"));
+            string pausedLog = PauseAndResume("t09", 242, t => t.DownloadState == enumDownloadState.STATE_PROCESSING && t.ConvertProcess > 0, 60000);
+            Assert.DoesNotContain("Write ID3 Tag", pausedLog);
         }
 
         /// <summary>A file of the track's name is there already, and the track is downloaded twice.</summary>
