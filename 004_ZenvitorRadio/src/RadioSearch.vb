@@ -153,7 +153,7 @@ Public Class RadioSearch
                         ' The quoted arguments of Listen(...) are read in order as station ID,
                         ' name and origin.
                         Dim ListenNowMatch As String() = Utils.RegexGetAll(ListenNow, "'.*?'", True)
-                        If Not ListenNowMatch Is Nothing AndAlso ListenNowMatch.Length > 0 Then
+                        If Not ListenNowMatch Is Nothing AndAlso ListenNowMatch.Length >= 3 Then
 
                             Dim sID As String = ListenNowMatch(0).Replace("'", "").Trim()
                             ' The name is HTML-decoded and then JS-unescaped, while the origin is
