@@ -268,10 +268,10 @@ Public Class DownloadTask
                 For i As Integer = nodes.Count - 1 To 0 Step -1
                     Dim url = nodes(i).Item("url").InnerText
                     Dim outputFile As String = nodes(i).Item("file").InnerText
-                    ' The save methods here never write a tempfile element, so this is empty for
-                    ' items they created.
+                    ' The save methods here never write a tempfile element, so for items they
+                    ' created the temp path is derived from the output file.
                     Dim tmpNode As XmlNode = nodes(i).Item("tempfile")
-                    Dim tmpfile As String = If(tmpNode IsNot Nothing, tmpNode.InnerText, String.Empty)
+                    Dim tmpfile As String = If(tmpNode IsNot Nothing, tmpNode.InnerText, If(String.IsNullOrEmpty(outputFile), String.Empty, Utils.GetDownloadTempFile(outputFile)))
                     Dim taskinfo = GetTaskInfoFromUrl(taskInfos, url)
                     If taskinfo IsNot Nothing Then
                         If deleteFile = True Then
@@ -293,9 +293,9 @@ Public Class DownloadTask
                         parentnode.RemoveChild(nodes(i))
                     End If
                 Next
+                ' Saved even when nothing matched.
+                xmlDoc.Save(m_CacheFile)
             End If
-            ' Saved even when nothing matched.
-            xmlDoc.Save(m_CacheFile)
             Return True
         Catch ex As Exception
             Logger.Log.e(ex)
