@@ -90,8 +90,8 @@ Class Utils
             Dim ext As String = Path.GetExtension(target.AbsolutePath)
             If ext <> "" Then
                 For Each mExt As String In MediaExtensionNames
-                    If mExt.Contains(ext) Then
-                        Return ext.Trim(".")
+                    If String.Equals(mExt, ext, StringComparison.OrdinalIgnoreCase) Then
+                        Return mExt.Trim(".")
                     End If
                 Next
             End If
