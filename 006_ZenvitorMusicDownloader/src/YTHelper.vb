@@ -10,6 +10,7 @@ Class YTHelper
     Private Shared commDirFile As String = Directory.GetParent(Directory.GetParent(Application.UserAppDataPath).ToString()).ToString() & "\ZenvitorVideoHelper.dll"
     Private Shared commDirUpdateFile As String = commDirFile & ".update"
     Dim m_jsonOutput As String = Nothing
+    Dim m_errorOutput As String = Nothing
     Private Shared m_timer As System.Timers.Timer
     Friend Shared YTVersion As String = ""
 
@@ -52,6 +53,7 @@ Class YTHelper
             p.BeginOutputReadLine()
             p.BeginErrorReadLine()
             p.WaitForExit()
+            p.Dispose()
 
             m_versionOutput = Utils.RegexGet(m_versionOutput, "[\d\.]+", True)
             YTVersion = m_versionOutput
@@ -112,7 +114,9 @@ Class YTHelper
     Private Shared Sub DownloadUpdateFile()
         Try
             Dim wc As New System.Net.WebClient()
-            m_updateTempFile = System.IO.Path.GetTempFileName() & ".exe"
+            Dim tempBase As String = System.IO.Path.GetTempFileName()
+            File.Delete(tempBase)
+            m_updateTempFile = tempBase & ".exe"
             wc.DownloadFile(m_updateUrl, m_updateTempFile)
             If String.IsNullOrEmpty(m_updateMD5) OrElse Not String.Equals(GetFileMD5(m_updateTempFile), m_updateMD5.Trim(), StringComparison.OrdinalIgnoreCase) Then
                 File.Delete(m_updateTempFile)
@@ -121,6 +125,7 @@ Class YTHelper
             If (GetVersion(m_updateTempFile) > m_currentVersion) Then
                 Try
                     File.Copy(m_updateTempFile, commDirFile)
+                    File.Delete(m_updateTempFile)
                 Catch ex As Exception
                     File.Copy(m_updateTempFile, commDirUpdateFile)
                     m_timer = New System.Timers.Timer
@@ -128,6 +133,8 @@ Class YTHelper
                     AddHandler m_timer.Elapsed, AddressOf updateTimerTicker
                     m_timer.Start()
                 End Try
+            Else
+                File.Delete(m_updateTempFile)
             End If
         Catch ex As Exception
         End Try
@@ -172,7 +179,7 @@ Class YTHelper
             If Not String.IsNullOrEmpty(viewpassword) Then
                 autheticStr &= String.Format(" --video-password ""{0}""", EscapeArgument(viewpassword))
             End If
-            Dim Args As String = String.Format("--no-check-certificate --dump-json --no-playlist ""{0}"" {1}", EscapeArgument(url), autheticStr)
+            Dim Args As String = String.Format("--dump-json --no-playlist ""{0}"" {1}", EscapeArgument(url), autheticStr)
             Dim p As New Process()
             With p.StartInfo
                 .FileName = YouTubeDLFile
@@ -184,15 +191,18 @@ Class YTHelper
                 .WorkingDirectory = Application.StartupPath
             End With
             AddHandler p.OutputDataReceived, AddressOf GetDumpJsonOutputDataHandler
-            AddHandler p.ErrorDataReceived, AddressOf GetDumpJsonOutputDataHandler
+            AddHandler p.ErrorDataReceived, AddressOf GetDumpJsonErrorDataHandler
+            m_jsonOutput = String.Empty
+            m_errorOutput = String.Empty
             p.Start()
             p.PriorityClass = ProcessPriorityClass.High
             p.BeginOutputReadLine()
             p.BeginErrorReadLine()
             p.WaitForExit()
+            p.Dispose()
 
             Dim text As String = Utils.RegexGet(m_jsonOutput, "\{.*\}", True)
-            m_jsonOutput = m_jsonOutput.Replace("youtube_dl", "ZenvitorDownloder")
+            m_errorOutput = m_errorOutput.Replace("youtube_dl", "ZenvitorDownloder")
             If Not String.IsNullOrEmpty(text) Then
                 Dim json As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(text)
                 If json Is Nothing Then
@@ -233,7 +243,7 @@ Class YTHelper
                 End If
                 Return Result
             Else
-                Logger.Log.w(m_jsonOutput)
+                Logger.Log.w(m_errorOutput)
             End If
         Catch ex As Exception
             Logger.Log.e(ex)
@@ -256,6 +266,12 @@ Class YTHelper
     Private Sub GetDumpJsonOutputDataHandler(ByVal sendingProcess As Object, ByVal outLine As System.Diagnostics.DataReceivedEventArgs)
         If Not String.IsNullOrEmpty(outLine.Data) Then
             m_jsonOutput = outLine.Data.ToString().Trim
+        End If
+    End Sub
+
+    Private Sub GetDumpJsonErrorDataHandler(ByVal sendingProcess As Object, ByVal outLine As System.Diagnostics.DataReceivedEventArgs)
+        If Not String.IsNullOrEmpty(outLine.Data) Then
+            m_errorOutput = outLine.Data.ToString().Trim
         End If
     End Sub
 

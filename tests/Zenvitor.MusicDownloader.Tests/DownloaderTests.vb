@@ -50,6 +50,20 @@ Public Class DownloaderTests
     End Sub
 
     <Fact>
+    Public Sub AWarningOfTheHelperAfterItsVideoInfoStillDownloads()
+        ' The helper as a script that writes a warning line to its error output once its JSON is out.
+        Directory.CreateDirectory(m_folder)
+        Dim helper = Path.Combine(m_folder, "warning-helper")
+        IO.File.WriteAllText(helper, "#!/bin/sh" & vbLf & """" & Config.VideoHelperFile & """ ""$@""" & vbLf &
+                             "status=$?" & vbLf & "echo 'WARNING: falling back on the generic extractor' >&2" & vbLf & "exit $status" & vbLf)
+        Process.Start("chmod", "+x """ & helper & """").WaitForExit()
+        Config.VideoHelperFile = helper
+        Dim d As New Downloader(Site & "t02", Path.Combine(m_folder, "warned.mp3"))
+
+        Assert.Equal(enumDownloadState.STATE_COMPLETED, Run(d))
+    End Sub
+
+    <Fact>
     Public Sub AnAddressWithNoVideoEndsInTheFailedState()
         Dim d As New Downloader(Site & "none", Path.Combine(m_folder, "none.mp3"))
 
