@@ -199,9 +199,13 @@ Public Class Converter
     Public Sub StopConvert()
         ' The encoder is killed first so that a worker blocked in WaitForExit can return. Anything
         ' thrown by Abort is swallowed.
-        If m_process IsNot Nothing AndAlso Not m_process.HasExited Then
-            m_process.Kill()
-        End If
+        m_stopped = True
+        Try
+            If m_process IsNot Nothing AndAlso Not m_process.HasExited Then
+                m_process.Kill()
+            End If
+        Catch ex As InvalidOperationException
+        End Try
         Try
             If m_thread IsNot Nothing AndAlso m_thread.IsAlive Then
                 m_thread.Abort()
@@ -413,10 +417,12 @@ Public Class Converter
             ' same Process object is started again for the second pass.
             With m_process
                 .StartInfo.Arguments = arg
+                .StartInfo.RedirectStandardError = False
                 .Start()
                 '不显示信息
                 .WaitForExit()
                 Dim code = .ExitCode
+                .StartInfo.RedirectStandardError = True
             End With
 
             'CONVERT ARGUMENT
