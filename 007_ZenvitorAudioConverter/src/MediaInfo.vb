@@ -88,37 +88,38 @@ Public Class MediaInfo
     Private Function GetDurationByFFmpeg(file As String) As Integer
         Try
             m_ffmpegOutput = New StringBuilder
-            Dim p As New Process
-            With p.StartInfo
-                .FileName = Config.ffmpegName
-                .UseShellExecute = False
-                .RedirectStandardOutput = True
-                .RedirectStandardError = True
-                .CreateNoWindow = True
-                .WorkingDirectory = System.Windows.Forms.Application.StartupPath '指定ffmpeg路径
-                ' Only -i is passed with no output, so ffmpeg prints the file details and exits.
-                ' Its exit code is ignored.
-                .Arguments = String.Format("-i ""{0}""", file)
-            End With
-            AddHandler p.OutputDataReceived, AddressOf OutputDataHandler
-            AddHandler p.ErrorDataReceived, AddressOf OutputDataHandler
-            With p
-                .Start()
-                .BeginOutputReadLine()
-                .BeginErrorReadLine()
-                ' The parameterless WaitForExit also waits for the asynchronous reads to drain, so
-                ' the buffer is complete before it is parsed.
-                .WaitForExit()
-            End With
-            If (m_ffmpegOutput.Length > 0) Then
-                ' The two patterns are applied in turn. "Duration: 00:03:35.40" yields "00:03:35",
-                ' and the fractional part is dropped.
-                With RegexGet(m_ffmpegOutput.ToString, New String() {"Duration[\s\:]+[\d\:]+", "\d+[\d\:]+\d"}, False)
-                    If Not String.IsNullOrEmpty(.ToString) Then
-                        Return FormatTimeFromString2Second(.ToString)
-                    End If
+            Using p As New Process
+                With p.StartInfo
+                    .FileName = Config.ffmpegName
+                    .UseShellExecute = False
+                    .RedirectStandardOutput = True
+                    .RedirectStandardError = True
+                    .CreateNoWindow = True
+                    .WorkingDirectory = System.Windows.Forms.Application.StartupPath '指定ffmpeg路径
+                    ' Only -i is passed with no output, so ffmpeg prints the file details and exits.
+                    ' Its exit code is ignored.
+                    .Arguments = String.Format("-i ""{0}""", file)
                 End With
-            End If
+                AddHandler p.OutputDataReceived, AddressOf OutputDataHandler
+                AddHandler p.ErrorDataReceived, AddressOf OutputDataHandler
+                With p
+                    .Start()
+                    .BeginOutputReadLine()
+                    .BeginErrorReadLine()
+                    ' The parameterless WaitForExit also waits for the asynchronous reads to drain, so
+                    ' the buffer is complete before it is parsed.
+                    .WaitForExit()
+                End With
+                If (m_ffmpegOutput.Length > 0) Then
+                    ' The two patterns are applied in turn. "Duration: 00:03:35.40" yields "00:03:35",
+                    ' and the fractional part is dropped.
+                    With RegexGet(m_ffmpegOutput.ToString, New String() {"Duration[\s\:]+[\d\:]+", "\d+[\d\:]+\d"}, False)
+                        If Not String.IsNullOrEmpty(.ToString) Then
+                            Return FormatTimeFromString2Second(.ToString)
+                        End If
+                    End With
+                End If
+            End Using
         Catch
         End Try
         ' Any failure or a missing match returns 0, which GetMediaInfos treats as an unusable
