@@ -101,6 +101,12 @@ namespace AudioRecorder
         {
             try
             {
+                _fileUploader.Stop();
+                if (_uploadFileStream != null)
+                {
+                    _uploadFileStream.Close();
+                    _uploadFileStream = null;
+                }
                 _poleClient.Stop();
                 // Re-enables idle detection, which is disabled while connected to keep the screen
                 // awake.
@@ -126,6 +132,13 @@ namespace AudioRecorder
         {
             try
             {
+                _fileUploader.Stop();
+                if (_uploadFileStream != null)
+                {
+                    _uploadFileStream.Close();
+                    _uploadFileStream = null;
+                }
+
                 // Handlers are detached before Abort so that late completions of calls still in
                 // flight do not reach this manager once the proxy is dropped.
                 _clientProxy.ClientConnectCompleted -= new EventHandler<System.ComponentModel.AsyncCompletedEventArgs>(ClientConnectCompleted);
@@ -168,11 +181,11 @@ namespace AudioRecorder
                 return;
             }
 
-            // Reading Result throws if the call failed; that is caught below and ends the session.
-            string result = e.Result;
-
             try
             {
+                // Reading Result throws if the call failed; that is caught below and ends the session.
+                string result = e.Result;
+
                 if (result.CompareTo(FILELIST) == 0)
                 {
                     ObservableCollection<CommAudioFileInfo> commAudioFileList = new ObservableCollection<CommAudioFileInfo>();
@@ -252,6 +265,14 @@ namespace AudioRecorder
         {
             if (CheckForConnectionFailure())
             {
+                return;
+            }
+
+            if (e.Error != null)
+            {
+                _uiManager.ErrorLog("Error uploading file");
+                _queryCompleted = true;
+                Stop();
                 return;
             }
 
