@@ -80,6 +80,8 @@ namespace AudioRecorder
         private long m_lMediaTick;
         private DispatcherTimer m_mediaClock;
         private bool m_warningStarted;
+        private Brush m_clockBrush;
+        private SoundEffect m_soundEffect = null;
 
         public List<AudioFileViewModel> _setCategoryItems = new List<AudioFileViewModel>();
 
@@ -479,6 +481,7 @@ namespace AudioRecorder
 
                         if (!m_warningStarted)
                         {
+                            m_clockBrush = textMediaClock.Foreground;
                             textMediaClock.Foreground = redBrush;
                             m_warningStarted = true;
                         }
@@ -644,7 +647,16 @@ namespace AudioRecorder
 
             // The sample rate comes from the Recorder and mono is hard-coded, so playback assumes
             // every file was written with the recorder's current format.
+            if (m_soundInstance != null)
+            {
+                m_soundInstance.Dispose();
+                m_soundInstance = null;
+            }
+            if (m_soundEffect != null)
+                m_soundEffect.Dispose();
+
             SoundEffect soundEffect = new SoundEffect(memoryStream.ToArray(), Recorder.Instance().SampleRate, AudioChannels.Mono);
+            m_soundEffect = soundEffect;
 
             m_soundInstance = soundEffect.CreateInstance();
             m_soundInstance.Play();
@@ -803,6 +815,8 @@ namespace AudioRecorder
         //bPlayCompleted :  true - playback stopped due to Completion of Playback
         private void StopMedia(bool bPlayCompleted)
         {
+            if (m_warningStarted)
+                textMediaClock.Foreground = m_clockBrush;
             m_warningStarted = false;
             //enable detailed pane management
             CategoryManager.Instance().PivotViewEnable(true);
@@ -887,6 +901,9 @@ namespace AudioRecorder
 
             //hide the details pane ...
             selectedFileViewItem.ShowDetails = false;
+
+            if (m_currentStatus == MEDIA_STATUS.PLAYING || m_currentStatus == MEDIA_STATUS.PLAYING_PAUSED)
+                return;
             
             _currentAudioFile = selectedFileViewItem.AudioFileInstance;
             // Play is enabled only when idle, so selecting an item never re-enables play during
@@ -1245,6 +1262,9 @@ namespace AudioRecorder
             SwitchToRecordAppBar();
             CategoryPivotViewModel currentPivot = CategoryManager.Instance().UpdateCurrentCategory((pivotView.SelectedItem as CategoryPivotViewModel).Name);
             AudioFileViewModel selectedFileView = currentPivot.SelectedItem;
+
+            if (m_currentStatus == MEDIA_STATUS.PLAYING || m_currentStatus == MEDIA_STATUS.PLAYING_PAUSED)
+                return;
 
             if (selectedFileView == null)
             {
