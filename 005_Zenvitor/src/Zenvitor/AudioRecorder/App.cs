@@ -131,7 +131,7 @@ namespace Zenvitor.AudioRecorder
             {
                 if (IsVelreDexVersion)
                 {
-                    return CommInfo.CopyRight.Replace("2018 ", "2022");
+                    return CommInfo.CopyRight.Replace("2018 ", "2022 ");
                 }
 
                 if (IsLorroTraVersion)
