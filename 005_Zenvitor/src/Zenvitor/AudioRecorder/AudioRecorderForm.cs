@@ -639,8 +639,13 @@ namespace Zenvitor.AudioRecorder
         {
             this.notifyIconTimer = new System.Timers.Timer();
             this.notifyIconTimer.Interval = 400;
+            this.notifyIconTimer.SynchronizingObject = this;
             this.notifyIconTimer.Elapsed += (s, e) =>
             {
+                if (!ReferenceEquals(s, this.notifyIconTimer))
+                {
+                    return;
+                }
                 this.notifyIconTimerTickCount++;
                 this.UpdateNotifyIcon();
             };
