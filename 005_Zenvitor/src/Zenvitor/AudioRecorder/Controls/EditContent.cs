@@ -1169,7 +1169,7 @@ namespace Zenvitor.AudioRecorder.Controls
                 }
                 catch (Exception e)
                 {
-                    this.log.ErrorFormat("Error in {0}: {1}, {2}.", desc, this.FileObj.FullPath, e.Message);
+                    this.log.ErrorFormat("Error in {0}: {1}, {2}.", desc, this.FileObj?.FullPath, e.Message);
                 }
             }
         }
