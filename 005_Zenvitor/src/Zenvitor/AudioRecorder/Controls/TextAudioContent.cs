@@ -254,13 +254,14 @@ namespace Zenvitor.AudioRecorder.Controls
 
         private const int cloudTextLimit = 500;
         /// <summary>
-        /// Trims the input to 2000 characters and shows how many remain. For example, 1800
-        /// characters show 200. Setting Text here raises TextChanged again. That second pass finds
-        /// exactly 2000 characters and changes nothing.
+        /// Trims the input to the current textLimit and shows how many remain. For example, 1800
+        /// characters under a 2000 limit show 200. Setting Text here raises TextChanged again. That
+        /// second pass finds exactly textLimit characters and changes nothing.
         /// </summary>
         private void SetText()
         {
-            int unit = 2000;
+            int unit = textLimit;
+            txtTextToAudio.MaxLength = unit;
             var txtLen = unit - txtTextToAudio.Text.Length;
             if (txtLen < 0) // to prevent double input
             {
