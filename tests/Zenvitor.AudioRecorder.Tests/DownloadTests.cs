@@ -125,6 +125,9 @@ namespace Zenvitor.AudioRecorder.Tests
 
             Assert.Equal(1, mostAtOnce);
             Assert.Equal(Path.Combine(AppConfig.DownOutputDir, "Phase Lock.mp3"), tracks[0].FullPath);
+            // A name that holds a slash still names a file in the download folder.
+            var slashed = new TrackItem { GUID = Guid.NewGuid().ToString(), ArtistName = "The Sines", TrackName = "Sine/Cosine", Duration = 100 };
+            Assert.Equal(Path.Combine(AppConfig.DownOutputDir, "SineCosine.mp3"), new DownTrack(slashed).FullPath);
             WaitDownloaded(tracks[1].FullPath);
             // The tag is written just after the completed state; the length is read once it is in.
             Ui.WaitFor(() => Zenvitor.Utils.ID3.Tag.GetTag(tracks[1].FullPath, false)?.Performer == "The Squares" ? "tagged" : null, 10000);

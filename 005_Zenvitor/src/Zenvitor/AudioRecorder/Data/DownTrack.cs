@@ -242,10 +242,11 @@ namespace Zenvitor.AudioRecorder.Data
             this.DownloadFormat = GetDownloadFormat();
             this.CreateTime = DateTime.Now;
 
-            // The path is the output directory plus the track name plus the lower-cased format;
+            // The path is the output directory plus the track name (without the characters a file
+            // name can't hold) plus the lower-cased format;
             // for example, format MP3 and name Song give Song.mp3 in AppConfig.DownOutputDir.
             this.FullPath = string.Format("{0}.{1}",
-                System.IO.Path.Combine(AppConfig.DownOutputDir, item != null ? item.TrackName : this.ID),
+                System.IO.Path.Combine(AppConfig.DownOutputDir, item != null ? CommUtilities.Utils.RemoveInvalidChars(item.TrackName) : this.ID),
                 this.DownloadFormat.ToLower());
 
             SetUrl(url);
@@ -426,6 +427,7 @@ namespace Zenvitor.AudioRecorder.Data
             if (sender == downloader)
             {
                 ConvertProcess = process;
+                ConvertProgressChanged(this, EventArgs.Empty);
             }
         }
 
