@@ -56,15 +56,15 @@ namespace Zenvitor.AudioRecorder.Data
         {
             if (string.IsNullOrEmpty(id))
                 return null;
-            // The position is looked up and the list is read under two separate locks, so the
-            // bounds check guards against the list having shrunk in between.
-            int i = GetTrackIndex(id);
-            if (i < 0)
-            {
-                return null;
-            }
+            // The position is looked up and the list is read under one lock, and the bounds
+            // check guards against a position past the end of the list.
             lock (mutex)
             {
+                int i = GetTrackIndex(id);
+                if (i < 0)
+                {
+                    return null;
+                }
                 if(i < data.Count)
                     return data[i];
             }
@@ -116,12 +116,12 @@ namespace Zenvitor.AudioRecorder.Data
                 return -1;
             // A repeated lookup of the same ID returns the cached position without touching the
             // dictionary.
-            if (id == lastQueryId)
-            {
-                return lastQueryIndex; 
-            }
             lock (mutex)
             {
+                if (id == lastQueryId)
+                {
+                    return lastQueryIndex; 
+                }
                 if(index.ContainsKey(id))
                 {
                     lastQueryId = id;
@@ -178,7 +178,10 @@ namespace Zenvitor.AudioRecorder.Data
             if (track == null)
                 return;
             // An unknown track gives -1, which RemoveAt ignores through its bounds check.
-            RemoveAt(GetTrackIndex(track.ID));
+            lock (mutex)
+            {
+                RemoveAt(GetTrackIndex(track.ID));
+            }
         }
 
         public void RemoveAt(int i)
