@@ -211,6 +211,7 @@ namespace Zenvitor.AudioRecorder.Forms
             // form.
             this.editor.CleanUp();
             AppConfig.UnregisterPropertyChangedHanler(this.OnAppConfigChanged);
+            LanguageProcessor.LanguageChanged -= this.OnLanguageChanged;
             this.fileMenu.Close();
             this.editMenu.Close();
             this.toolsMenu.Close();
