@@ -97,9 +97,17 @@ namespace Zenvitor.AudioRecorder.Tests
             AppConfig.AppCloseToTray = false;
             Ui.Post(() => Main.Close());
             var dialog = Ui.WaitForForm<CloseActionForm>();
-            Ui.Run(() => Ui.Click(Ui.Field<Control>(dialog, "btnCancel")));
+            // Cancel drops the choices made in the dialog.
+            Ui.Run(() =>
+            {
+                Ui.Field<RadioButton>(dialog, "radioMinimize").Checked = true;
+                Ui.Field<CheckBox>(dialog, "chkDoNoShow").Checked = true;
+                Ui.Click(Ui.Field<Control>(dialog, "btnCancel"));
+            });
             Ui.WaitClosed<CloseActionForm>();
             Assert.True(Ui.Run(() => Main.Visible && !Main.IsDisposed));
+            Assert.False(AppConfig.AppCloseToTray);
+            Assert.True(AppConfig.AppExitConfirm);
 
             // "Minimize to tray" and "don't ask again": this close hides, later ones go to the tray unasked.
             Ui.Post(() => Main.Close());

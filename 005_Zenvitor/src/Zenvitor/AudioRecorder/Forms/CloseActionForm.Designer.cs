@@ -18,6 +18,8 @@ namespace Zenvitor.AudioRecorder.Forms
         private RoundButton2 btnOK;
         private System.Windows.Forms.PictureBox picIcon;
         private System.Windows.Forms.Panel pnlBottom;
+        private bool originalCloseToTray;
+        private bool originalExitConfirm;
 
         /// <summary>
         /// Constructor.
@@ -38,6 +40,9 @@ namespace Zenvitor.AudioRecorder.Forms
         {
             base.OnLoad(e);
 
+            originalCloseToTray = AppConfig.AppCloseToTray;
+            originalExitConfirm = AppConfig.AppExitConfirm;
+
             radioExit.Checked = !AppConfig.AppCloseToTray;
         }
 
@@ -48,6 +53,14 @@ namespace Zenvitor.AudioRecorder.Forms
             btnCancel.Click += (sender, e) => { this.DialogResult = DialogResult.Cancel; };
             radioExit.CheckedChanged += (sender, e) => { AppConfig.AppCloseToTray = !radioExit.Checked; };
             radioMinimize.CheckedChanged += (sender, e) => { AppConfig.AppCloseToTray = !radioExit.Checked; };
+            this.FormClosed += (sender, e) =>
+            {
+                if (this.DialogResult != DialogResult.OK)
+                {
+                    AppConfig.AppCloseToTray = originalCloseToTray;
+                    AppConfig.AppExitConfirm = originalExitConfirm;
+                }
+            };
         }
 
         private void OnLanguageChanged()
