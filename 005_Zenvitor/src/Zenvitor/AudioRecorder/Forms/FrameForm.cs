@@ -527,7 +527,7 @@ namespace Zenvitor.AudioRecorder.Forms
                     // When maximizing is disabled, a maximize system command, such as one raised
                     // by double-clicking the caption area, is swallowed here instead of reaching
                     // the base.
-                    if (m.WParam == (IntPtr)WIN32_SC_MAXIMIZE2 && !MaximizeBox)
+                    if ((m.WParam.ToInt64() & 0xFFF0) == WIN32_SC_MAXIMIZE2 && !MaximizeBox)
                     {
                         m.WParam = IntPtr.Zero;
                         handled = true;
