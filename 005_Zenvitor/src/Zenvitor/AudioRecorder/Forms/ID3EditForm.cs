@@ -114,7 +114,7 @@ namespace Zenvitor.AudioRecorder.Forms
 
             try
             {
-                picImg.Image = Image.FromFile(filePath);
+                picImg.Image = Image.FromStream(new MemoryStream(File.ReadAllBytes(filePath)));
 
             }
             catch (Exception ex)
@@ -146,6 +146,8 @@ namespace Zenvitor.AudioRecorder.Forms
             if (!Zenvitor.Utils.ID3.Tag.RemoveTag(this.TrackFile.FullPath))
             {
                 log.ErrorFormat(@"Failed to clear id3 tag of file, {0}.", this.TrackFile.FullPath);
+
+                return;
             }
 
             // The Track's artist, album and year are blanked to match the file.
