@@ -98,6 +98,7 @@ namespace Zenvitor.AudioRecorder.Forms
                     // The triangle is centered horizontally in the top strip; at width 316 it
                     // starts at x=(316-11)/2=152.
                     g.DrawImage(triImg, new Rectangle((bmp.Width - TriSize.Width) / 2, 0, TriSize.Width, TriSize.Height));
+                    triImg.Dispose();
 
                     // 绘制边框
                     var img = Resources.main_menu_bkg;
@@ -131,6 +132,7 @@ namespace Zenvitor.AudioRecorder.Forms
                     g.DrawImage(img, new Rectangle(OwnerPadding.Left, bmp.Height - OwnerPadding.Bottom, bmp.Width - OwnerPadding.Horizontal,
                         OwnerPadding.Bottom),
                         new Rectangle(OwnerPadding.Left, img.Height - OwnerPadding.Bottom, img.Width - OwnerPadding.Horizontal, OwnerPadding.Bottom), GraphicsUnit.Pixel);
+                    img.Dispose();
                 }
 
                 // The bitmap is handed over while it is still inside its using block and is
