@@ -58,7 +58,10 @@ namespace Zenvitor.AudioRecorder.Forms
                     frm.StartPosition = FormStartPosition.CenterParent;
                 }
 
-                return frm.ShowDialog(owner);
+                using(frm)
+                {
+                    return frm.ShowDialog(owner);
+                }
             }
             else
             {
@@ -102,12 +105,13 @@ namespace Zenvitor.AudioRecorder.Forms
                     notShowAgainRet = frm.DontShowAgainResult;
                 }
 
+                frm.Dispose();
                 return ret;
             }
             else
             {
                 notShowAgainRet = false;
-                return System.Windows.Forms.MessageBox.Show(text, caption, buttons, icon);
+                return System.Windows.Forms.MessageBox.Show(owner, text, caption, buttons, icon);
             }
         }
 
