@@ -97,6 +97,11 @@ namespace Zenvitor.AudioRecorder.Forms
             {
                 components.Dispose();
             }
+            if (disposing)
+            {
+                textBrush.Dispose();
+                strFormat.Dispose();
+            }
             base.Dispose(disposing);
         }
 
