@@ -46,6 +46,8 @@ namespace Zenvitor.AudioRecorder.Forms
         /// Transfer sets it back to null once the wait ends.
         /// </summary>
         private Converter convertor = null;
+        private bool transferring = false;
+        private bool closeRequested = false;
 
         /// <summary>
         /// Blocks until the dialog closes, because both branches call ShowDialog. Files in
@@ -221,11 +223,16 @@ namespace Zenvitor.AudioRecorder.Forms
             }
 
             btnStart.Enabled = false;
+            transferring = true;
 
             // add files to itunes
             List<int> selectedIndex = dgvTasks.GetSelectedRowsIndexOrdered();
             for (int i = 0; i < selectedIndex.Count; ++i)
             {
+                if (closeRequested)
+                {
+                    break;
+                }
                 // Skips any index outside the current rows.
                 if (selectedIndex[i] >= 0 && selectedIndex[i] < dgvTasks.RowCount)
                 {
@@ -251,6 +258,7 @@ namespace Zenvitor.AudioRecorder.Forms
                 }
             }
 
+            transferring = false;
             // Start comes back only if rows are still selected when the loop ends.
             btnStart.Enabled = dgvTasks.SelectedRows.Count > 0;
         }
@@ -261,6 +269,7 @@ namespace Zenvitor.AudioRecorder.Forms
         /// </summary>
         private void btnClose_Click(object sender, EventArgs e)
         {
+            closeRequested = true;
             if (convertor != null)
             {
                 try
@@ -278,7 +287,7 @@ namespace Zenvitor.AudioRecorder.Forms
         /// </summary>
         private void dgvTasks_SelectionChanged(object sender, EventArgs e)
         {
-            btnStart.Enabled = dgvTasks.SelectedRows.Count > 0;
+            btnStart.Enabled = !transferring && dgvTasks.SelectedRows.Count > 0;
             ShowTransferTrackInfo();
         }
         #endregion
