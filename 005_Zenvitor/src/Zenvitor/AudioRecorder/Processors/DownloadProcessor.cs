@@ -302,7 +302,7 @@ namespace Zenvitor.AudioRecorder.Processors
         {
             int numStarted = 0;
 
-            for (int i = 0; i < downloadList.Count && i < numCanStart; i++)
+            for (int i = 0; i < downloadList.Count; i++)
             {
                 DownTrack track = downloadList.GetTrack(i) as DownTrack;
                 // A track starts only if it is still waiting, has no lookup running and is in the
