@@ -295,7 +295,7 @@ namespace Zenvitor.AudioRecorder.Processors
             {
                 modifiers |= (uint)Modifiers.MOD_SHIFT;
             }
-            if (modifierKeyCode == Keys.LWin || modifierKeyCode == Keys.RWin)
+            if ((modifierKeyCode & Keys.KeyCode) == Keys.LWin || (modifierKeyCode & Keys.KeyCode) == Keys.RWin)
             {
                 modifiers |= (uint)Modifiers.MOD_WIN;
             }
