@@ -62,9 +62,9 @@ namespace Zenvitor.AudioRecorder.Processors
             {
                 return false;
             }
-            // Matches by searching the filter text for the lower-cased format, so "mp3" and "MP3"
-            // both match.
-            return id3SupportedFilesFilter.IndexOf(format.ToLower()) >= 0;
+            // Matches by looking up the lower-cased format, without a leading '.', in supportedFormats,
+            // so "mp3" and "MP3" both match.
+            return supportedFormats.Contains(format.ToLower().TrimStart('.'));
         }
 
         /// <summary>
