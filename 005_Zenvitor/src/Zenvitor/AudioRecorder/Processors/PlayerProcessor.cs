@@ -72,12 +72,13 @@ namespace Zenvitor.AudioRecorder.Processors
         /// <summary>
         /// Backing field for Preparing. Play(TrackItem) sets it true when a searched track is
         /// chosen, and FindTrackPlayableEntry clears it when that item's lookup ends while the item
-        /// is still current.
+        /// is still current. SetPlayingItem also clears it when the track item slot changes.
         /// </summary>
         private static bool preparing = false;
         /// <summary>
         /// Backing field for IngorePlayingProcess. SetPlayingItem sets it false when the file or
-        /// track item slot changes, and true when the station slot changes.
+        /// track item slot changes, and, when the station slot changes, true only if a station is
+        /// now current.
         /// </summary>
         private static bool ingorePlayingProcess = false;
         /// <summary>
@@ -291,7 +292,7 @@ namespace Zenvitor.AudioRecorder.Processors
                 string url = RadioStation.GetPlaybackableUrl(station);
                 // When no URL is found, nothing plays, but the station stays recorded as the
                 // current item.
-                if (!string.IsNullOrEmpty(url))
+                if (!string.IsNullOrEmpty(url) && PlayingStation == station)
                 {
                     // Called from the worker thread. Without a UIPlayExecuter, Player is called
                     // from that worker thread.
@@ -461,7 +462,7 @@ namespace Zenvitor.AudioRecorder.Processors
             string youTubeUrl = entry.Url;
             // The found URL is written onto the shared TrackItem object, so anything else holding
             // that object sees it.
-            PlayingTrackItem.URL = youTubeUrl;
+            track.URL = youTubeUrl;
 
             // The second slow step derives direct playback URLs from the entry's URL, passing
             // Player.GetWMPVersion() as it stands.
@@ -513,6 +514,7 @@ namespace Zenvitor.AudioRecorder.Processors
             {
                 PlayingTrackItem = titem;
                 IngorePlayingProcess = false;
+                Preparing = false;
 
                 changed = true;
             }
@@ -520,7 +522,7 @@ namespace Zenvitor.AudioRecorder.Processors
             if (PlayingStation != station)
             {
                 PlayingStation = station;
-                IngorePlayingProcess = true; /// station is not avaiable process caller
+                IngorePlayingProcess = station != null; /// station is not avaiable process caller
 
                 changed = true;
             }
