@@ -275,36 +275,39 @@ namespace Zenvitor.AudioRecorder.Processors
             ScheduleTask.ScheduledTask runningTask = null;
             ScheduleTask.ScheduledTask comingTask = null;
 
-            foreach (ScheduleTask.ScheduledTask task in taskList.Values)
+            lock (taskListMutexObj)
             {
-                if (task == null)
+                foreach (ScheduleTask.ScheduledTask task in taskList.Values)
                 {
-                    continue;
-                }
-
-                // Jobs that are not Waiting are left out of scheduling; only Running ones are
-                // remembered for the report.
-                if (task.Status != ScheduleTask.ScheduledTask.TaskStatus.Waiting)
-                {
-                    if (task.Status == ScheduleTask.ScheduledTask.TaskStatus.Running)
+                    if (task == null)
                     {
-                        runningTask = task;
+                        continue;
                     }
 
-                    continue;
-                }
-                
-                // A due job is left out of the countdown search, since it is about to be started.
-                if (task.IsStartTime(timeNow))
-                {
-                    startingTask = task;
-                    continue;
-                }
+                    // Jobs that are not Waiting are left out of scheduling; only Running ones are
+                    // remembered for the report.
+                    if (task.Status != ScheduleTask.ScheduledTask.TaskStatus.Waiting)
+                    {
+                        if (task.Status == ScheduleTask.ScheduledTask.TaskStatus.Running)
+                        {
+                            runningTask = task;
+                        }
 
-                if (timeMin > task.StartTime)
-                {
-                    timeMin = task.StartTime;
-                    comingTask = task;
+                        continue;
+                    }
+                
+                    // A due job is left out of the countdown search, since it is about to be started.
+                    if (task.IsStartTime(timeNow))
+                    {
+                        startingTask = task;
+                        continue;
+                    }
+
+                    if (timeMin > task.StartTime)
+                    {
+                        timeMin = task.StartTime;
+                        comingTask = task;
+                    }
                 }
             }
 
@@ -346,7 +349,7 @@ namespace Zenvitor.AudioRecorder.Processors
         }
 
         /// <summary>
-        /// Values are copied under the lock and written after it is released; any exception is
+        /// Values are copied and written under the lock; any exception is
         /// logged and swallowed, leaving the in-memory list as it is.
         /// </summary>
         private static void SaveTaskListToFile()
@@ -358,9 +361,9 @@ namespace Zenvitor.AudioRecorder.Processors
                 lock (taskListMutexObj)
                 {
                     list.AddRange(taskList.Values);
-                }
 
-                ScheduleTask.TaskIO.SaveTaskListToXml(list);
+                    ScheduleTask.TaskIO.SaveTaskListToXml(list);
+                }
             }
             catch (Exception ex)
             {
