@@ -30,12 +30,12 @@ namespace Zenvitor.AudioRecorder.Processors
             }
             else if (bytes < GB)
             {
-                // Example: 1572864 bytes is 1 MB plus 512 KB; 512 divided by 10 gives 51, so the
-                // result is "1.51MB".
-                return string.Format("{0}.{1:d2}MB", bytes / MB, (bytes % MB) / KB / 10);
+                // Example: 1572864 bytes is 1 MB plus 512 KB; 512 KB is 50 hundredths of a MB, so the
+                // result is "1.50MB".
+                return string.Format("{0}.{1:d2}MB", bytes / MB, (bytes % MB) * 100 / MB);
             }
 
-            return string.Format("{0}.{1:d2}GB", bytes / GB, (bytes % GB) / MB / 10);
+            return string.Format("{0}.{1:d2}GB", bytes / GB, (bytes % GB) * 100 / GB);
         }
 
         #endregion
