@@ -1236,7 +1236,7 @@ namespace Zenvitor.AudioRecorder.Resource
 
         public Image RadioShareOn
         {
-            get { return ResourceCustom.share_on; }
+            get { return ResourceCustom.share_on_x2; }
         }
 
 

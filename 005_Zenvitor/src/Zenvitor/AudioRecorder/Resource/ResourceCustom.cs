@@ -553,6 +553,7 @@ namespace Zenvitor.AudioRecorder.Resource
         public static Bitmap share_normal => Normal;
         public static Bitmap share_normal_x2 => Large;
         public static Bitmap share_on => Normal;
+        public static Bitmap share_on_x2 => Large;
         public static Bitmap sizing => Normal;
         public static Bitmap sizing_x2 => Large;
         public static Bitmap soud_no_down => Normal;
