@@ -1,18 +1,21 @@
 /*
- * Stand-in for the Windows calls with which SystemOperation (005_Zenvitor/src/Zenvitor/AudioRecorder/
- * Utilities/SystemOperation.cs) logs off, shuts down or restarts the computer: kernel32
- * GetCurrentProcess, advapi32 OpenProcessToken, LookupPrivilegeValue and AdjustTokenPrivileges,
- * and user32 ExitWindowsEx. Built as libkernel32.so and libadvapi32.so, and linked into
- * libuser32.so for ExitWindowsEx. It never stops this machine: ExitWindowsEx only appends the
- * request ("ExitWindowsEx flags=N reason=N") to the file named by $ZENVITOR_POWER_LOG, by default
- * $TMPDIR/zenvitor-power-requests.log, and always reports success, so that the caller's fallback
- * (ScheduledTask runs "shutdown -s -f -t 0" when ExitWindowsEx fails) is never reached.
+ * Stand-in for the Windows calls with which SystemOperation
+ * (005_Zenvitor/src/Zenvitor/AudioRecorder/Utilities/SystemOperation.cs) logs off, shuts down or
+ * restarts the computer: kernel32 GetCurrentProcess and CloseHandle, advapi32 OpenProcessToken,
+ * LookupPrivilegeValue and AdjustTokenPrivileges, and user32 ExitWindowsEx. Built as libkernel32.so
+ * and libadvapi32.so, and linked into libuser32.so for ExitWindowsEx. It never stops this machine:
+ * ExitWindowsEx only appends the request ("ExitWindowsEx flags=N reason=N") to the file named by
+ * $ZENVITOR_POWER_LOG, by default $TMPDIR/zenvitor-power-requests.log, and always reports success,
+ * so that the caller's fallback (ScheduledTask runs "shutdown -s -f -t 0" when ExitWindowsEx fails)
+ * is never reached.
  */
 #include <stdio.h>
 #include <stdlib.h>
 #include <stdint.h>
 
 void *GetCurrentProcess(void) { return (void *)(intptr_t)-1; }
+
+int CloseHandle(void *handle) { (void)handle; return 1; }
 
 int OpenProcessToken(void *process, int access, void **token)
 {

@@ -26,6 +26,9 @@ namespace Zenvitor.AudioRecorder.Utilities
         [DllImport("kernel32.dll", ExactSpelling = true)]
         private static extern IntPtr GetCurrentProcess();
 
+        [DllImport("kernel32.dll", SetLastError = true)]
+        private static extern bool CloseHandle(IntPtr hObject);
+
         [DllImport("advapi32.dll", ExactSpelling = true, SetLastError = true)]
         private static extern bool OpenProcessToken(IntPtr h, int acc, ref IntPtr phtok);
 
@@ -75,6 +78,7 @@ namespace Zenvitor.AudioRecorder.Utilities
             //上一步获得的是 ACCOUNT_ADJUST_PRIVILEGES和 ACCOUNT_QUERY权限
             ok = LookupPrivilegeValue(null, SE_SHUTDOWN_NAME, ref tp.Luid);
             ok = AdjustTokenPrivileges(htok, false, ref tp, 0, IntPtr.Zero, IntPtr.Zero);
+            CloseHandle(htok);
             // EWX_LOGOFF is 0, so no other action is combined; the reason code is also 0.
             ok = ExitWindowsEx(EWX_LOGOFF, 0);
             return ok;
@@ -97,6 +101,7 @@ namespace Zenvitor.AudioRecorder.Utilities
             //上一步获得的是 ACCOUNT_ADJUST_PRIVILEGES和 ACCOUNT_QUERY权限
             ok = LookupPrivilegeValue(null, SE_SHUTDOWN_NAME, ref tp.Luid);
             ok = AdjustTokenPrivileges(htok, false, ref tp, 0, IntPtr.Zero, IntPtr.Zero);
+            CloseHandle(htok);
             ok = ExitWindowsEx(EWX_SHUTDOWN, 0);
             return ok;
         }
@@ -118,6 +123,7 @@ namespace Zenvitor.AudioRecorder.Utilities
             //上一步获得的是 ACCOUNT_ADJUST_PRIVILEGES和ACCOUNT_QUERY权限
             ok = LookupPrivilegeValue(null, SE_SHUTDOWN_NAME, ref tp.Luid);
             ok = AdjustTokenPrivileges(htok, false, ref tp, 0, IntPtr.Zero, IntPtr.Zero);
+            CloseHandle(htok);
             ok = ExitWindowsEx(EWX_REBOOT, 0);
             return ok;
         }
