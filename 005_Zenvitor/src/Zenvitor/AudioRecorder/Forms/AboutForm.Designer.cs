@@ -83,6 +83,7 @@ namespace Zenvitor.AudioRecorder.Forms
 
             OnLanguageChanged();
             Processors.LanguageProcessor.LanguageChanged += OnLanguageChanged;
+            FormClosed += (sender, args) => Processors.LanguageProcessor.LanguageChanged -= OnLanguageChanged;
         }
 
         private void ShowRegInfo()

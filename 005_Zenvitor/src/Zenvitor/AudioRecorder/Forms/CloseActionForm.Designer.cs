@@ -34,6 +34,7 @@ namespace Zenvitor.AudioRecorder.Forms
             BindEvents();
             OnLanguageChanged();
             Processors.LanguageProcessor.LanguageChanged += OnLanguageChanged;
+            FormClosed += (sender, args) => Processors.LanguageProcessor.LanguageChanged -= OnLanguageChanged;
         }
 
         protected override void OnLoad(EventArgs e)

@@ -107,6 +107,7 @@ namespace Zenvitor.AudioRecorder.Forms
             // changes.
             OnLanguageChanged();
             LanguageProcessor.LanguageChanged += OnLanguageChanged;
+            FormClosed += (sender, args) => LanguageProcessor.LanguageChanged -= OnLanguageChanged;
 
             UpdateRegisteringStatus();
             UpdateRegisterInfo();

@@ -122,6 +122,7 @@ namespace Zenvitor.AudioRecorder.Forms
             LoadVisualStyles();
             OnLanguageChanged();
             LanguageProcessor.LanguageChanged += OnLanguageChanged;
+            FormClosed += (sender, args) => LanguageProcessor.LanguageChanged -= OnLanguageChanged;
         }
 
         /// <summary>
