@@ -1,5 +1,5 @@
 /*
- * Issue 3: the start path creates the main window and every page, the navigation shows each page,
+ * The start path creates the main window and every page, the navigation shows each page,
  * and the settings are saved and read back.
  */
 using System;

@@ -1,5 +1,5 @@
 /*
- * Issue 15: the audio editor (AudioEditorForm over Zenvitor.AudioEditor.Editor), opened from
+ * The audio editor (AudioEditorForm over Zenvitor.AudioEditor.Editor), opened from
  * Tools → Audio Editor and driven through its menu codes, its dialogs and drags on the waveform,
  * on WAV files made here with ffmpeg.
  */

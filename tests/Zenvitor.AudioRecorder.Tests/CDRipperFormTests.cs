@@ -1,5 +1,5 @@
 /*
- * Issue 14: the CD Ripper dialog (CDRipperForm), opened from the Tools menu, over part 003 and the
+ * The CD Ripper dialog (CDRipperForm), opened from the Tools menu, over part 003 and the
  * drive stand-in whose disc is a folder holding two tracks of a catalogue album of the stand-in
  * server (The Sines, "Pure Tones": Morning Sine 184 s, Quiet Carrier 207 s); CDDB answers from the
  * server. The CD Burner dialog only points to the system's help.

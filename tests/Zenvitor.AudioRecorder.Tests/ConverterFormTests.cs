@@ -1,5 +1,5 @@
 /*
- * Issue 12: the Audio Converter dialog (ConvertorForm) and the To iTunes dialog (iTunesForm), opened
+ * The Audio Converter dialog (ConvertorForm) and the To iTunes dialog (iTunesForm), opened
  * from the Tools menu, converting through part 007's Converter with ffmpeg; To iTunes adds the
  * converted files to the iTunes COM stand-in's library (stubs/iTunes).
  */

@@ -1,5 +1,5 @@
 /*
- * Issue 10: the Download page (DownloadContent), the queue (DownloadProcessor, DownTrack) and Video
+ * The Download page (DownloadContent), the queue (DownloadProcessor, DownTrack) and Video
  * to MP3, against the stand-in video site (stubs/server/services/video.py) through the video helper.
  * A page of the site becomes an MP3 of the track's length in the download folder and lands in the
  * downloaded list; so does a search result; pause and resume; a bad address fails with its log;

@@ -1,5 +1,5 @@
 /*
- * Issue 13: the ID3 Tag Editor (ID3EditForm) writes tags and a cover that ffprobe reads back; the ID3
+ * The ID3 Tag Editor (ID3EditForm) writes tags and a cover that ffprobe reads back; the ID3
  * Tag Identifier (ID3IdentifierForm) identifies a re-encoded catalogue track through part 001 and the
  * stand-in server, writes the tags found, reports no match for unknown audio, and stops with the trial
  * reminder after three identifications. The identification count is kept under an app name of these

@@ -1,5 +1,5 @@
 /*
- * Issue 8: the Library page (LibraryContent) over part 002's playlists and Track: make a playlist,
+ * The Library page (LibraryContent) over part 002's playlists and Track: make a playlist,
  * add files and see their durations, rename a track, remove one from the list or to the recycle
  * bin, rename and delete a playlist, play a track and walk the list with previous and next, open
  * its folder, edit its tags, the naming dialog's own message for a blank name, and a recording that

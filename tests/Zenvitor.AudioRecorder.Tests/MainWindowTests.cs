@@ -1,5 +1,5 @@
 /*
- * Issue 4: the main window's own jobs, each through the real forms and menu items: the first-run
+ * The main window's own jobs, each through the real forms and menu items: the first-run
  * guide, the tray icon, closing, the language menu, the help links, feedback, the update check,
  * registration, account and buy; the tray's Exit is last (collection "exit").
  */

@@ -1,5 +1,5 @@
 /*
- * Issue 17: the Options dialog (OptionsForm). OK saves the settings and the running program follows:
+ * The Options dialog (OptionsForm). OK saves the settings and the running program follows:
  * the next recording takes the new format, a new record hotkey is registered at once, one that can't
  * be parsed is refused, one taken by another registration is reported; "run at start-up" writes and
  * removes the Run value of the user registry (Mono's here) with /autoStart; Cancel changes nothing.

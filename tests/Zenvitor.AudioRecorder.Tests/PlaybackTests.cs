@@ -1,5 +1,5 @@
 /*
- * Issue 7: playback through the player bar (PlayerControl), PlayerProcessor and part 008's Player
+ * Playback through the player bar (PlayerControl), PlayerProcessor and part 008's Player
  * over the device stand-ins (a clock over the length ffprobe reads): a browsed file plays with its
  * time moving, pauses, resumes and stops; a track ends by itself; a missing file gives the player's
  * error; volume and the play-mode popup; then 008's rules (supported formats, the error branch, a

@@ -1,5 +1,5 @@
 /*
- * Issue 11: the Radio page (RadioContent), shown as the main form shows it, lists the genres,
+ * The Radio page (RadioContent), shown as the main form shows it, lists the genres,
  * languages and countries of part 004, searches the stand-in station directory and plays a station
  * through PlayerProcessor.
  */

@@ -1,5 +1,5 @@
 /*
- * Issue 5: recording from the Record page (IndexContent, RecordProcessor, Zenvitor.RecordAudio over
+ * Recording from the Record page (IndexContent, RecordProcessor, Zenvitor.RecordAudio over
  * the capture stand-in, which delivers silence, a tone or a tone with pauses as ZENVITOR_CAPTURE
  * says), the record popups, the missing-folder path, auto split, the hotkeys and the rules (trial
  * cap, split, skipping silence, deleting small files, file names). This copy is unregistered, so a

@@ -1,5 +1,5 @@
 /*
- * Issue 6: scheduled recording. The Task dialog (ScheduleForm) over ScheduleTaskProcessor, whose
+ * Scheduled recording. The Task dialog (ScheduleForm) over ScheduleTaskProcessor, whose
  * timer the start runs on the UI thread; due tasks record through RecordProcessor into the
  * recording folder, repeat as set, move on a day when daily, and ask SystemOperation to shut down
  * when finished (the native stand-in only writes the request down). Tasks persist in

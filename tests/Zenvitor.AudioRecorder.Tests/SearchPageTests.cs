@@ -1,5 +1,5 @@
 /*
- * Issue 9: the Search page (SearchContent) searches through part 009 (Music) against the stand-in
+ * The Search page (SearchContent) searches through part 009 (Music) against the stand-in
  * music service and video helper, lists the tracks, loads more, and hands a result to the player
  * and to the download list.
  */

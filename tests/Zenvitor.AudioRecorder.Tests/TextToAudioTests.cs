@@ -1,5 +1,5 @@
 /*
- * Issue 16: the AudioText page (AudioTextContent hosting TextAudioContent) speaks pasted or typed text
+ * The AudioText page (AudioTextContent hosting TextAudioContent) speaks pasted or typed text
  * with the local voice (espeak-ng) into a WAV in the chosen output folder, plays it, stops a long
  * conversion on Cancel, answers empty text with its message, and gates the cloud voice: without paid
  * time (Passport stand-in) the box offers Buy, which opens the purchase page.
