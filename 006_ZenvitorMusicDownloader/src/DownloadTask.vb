@@ -268,13 +268,13 @@ Public Class DownloadTask
                 For i As Integer = nodes.Count - 1 To 0 Step -1
                     Dim url = nodes(i).Item("url").InnerText
                     Dim outputFile As String = nodes(i).Item("file").InnerText
-                    ' The save methods here never write a tempfile element, so for items they
-                    ' created the temp path is derived from the output file.
-                    Dim tmpNode As XmlNode = nodes(i).Item("tempfile")
-                    Dim tmpfile As String = If(tmpNode IsNot Nothing, tmpNode.InnerText, If(String.IsNullOrEmpty(outputFile), String.Empty, Utils.GetDownloadTempFile(outputFile)))
                     Dim taskinfo = GetTaskInfoFromUrl(taskInfos, url)
                     If taskinfo IsNot Nothing Then
                         If deleteFile = True Then
+                            ' The save methods here never write a tempfile element, so for items they
+                            ' created the temp path is derived from the output file.
+                            Dim tmpNode As XmlNode = nodes(i).Item("tempfile")
+                            Dim tmpfile As String = If(tmpNode IsNot Nothing, tmpNode.InnerText, If(String.IsNullOrEmpty(outputFile), String.Empty, Utils.GetDownloadTempFile(outputFile)))
                             ' Delete failures are ignored so the entry is still removed from the
                             ' list.
                             Try
