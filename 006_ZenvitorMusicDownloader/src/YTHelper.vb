@@ -94,7 +94,7 @@ Class YTHelper
         Try
             m_currentVersion = GetVersion(YouTubeDLFile)
             If m_currentVersion > 0 Then
-                Dim versionurl As String = "http://support.example/update/video-downoloader-helper/video-downloader-update.php?id=" & m_currentVersion
+                Dim versionurl As String = "https://support.example/update/video-downoloader-helper/video-downloader-update.php?id=" & m_currentVersion
                 Dim str As String = New System.Net.WebClient().DownloadString(versionurl)
                 If str.Contains("<zenvitor>") AndAlso str.Contains("</zenvitor>") Then
                     Dim xml As New Xml.XmlDocument

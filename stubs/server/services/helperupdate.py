@@ -1,4 +1,5 @@
-"""Stands in for the update server of the video helper (006 YTHelper.Update), http://support.example:
+"""Stands in for the update server of the video helper (006 YTHelper.Update), support.example. YTHelper asks it
+over https://, which this server can't serve (CONNECT gets 405), so only a direct request reaches it:
   update/video-downoloader-helper/video-downloader-update.php?id=<version>
       the client sends its helper's version as YTHelper reads it (yt-dlp 2023.03.04 -> 20230304). When
       the yt-dlp of this machine is newer, the answer is <zenvitor><id/><url/><md5/></zenvitor> naming
