@@ -117,7 +117,7 @@ namespace Zenvitor.AudioRecorder.Forms
 
         private void OnLanguageChanged()
         {
-            this.mmiHowToUse.CustomText = Lang.Get("OnlineSupport", false);
+            this.mmiHowToUse.CustomText = Lang.Get("UserGuide", false);
             this.mmiSupport.CustomText = Lang.Get("Support", false);
             this.mmiAbout.CustomText = Lang.Get("About", false);
 
