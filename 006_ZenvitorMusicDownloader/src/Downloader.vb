@@ -553,8 +553,9 @@ Public Class Downloader
                             m_fileStream.Write(buff, 0, CInt(count))
                             count = responseStream.Read(buff, 0, buff.Length)
                         Catch ex As Exception
+                            ' A lost connection: the next attempt resumes from the temp file.
                             Log(ex.ToString(), enumLogType.LOG_ERROR)
-                            Exit While
+                            Continue For
                         End Try
                         ' Checked after each chunk. PauseDownload also aborts the thread, so this
                         ' flag alone doesn't decide when the loop ends.
@@ -565,6 +566,11 @@ Public Class Downloader
                     responseStream.Close()
                     ' The converter reads the temp file, so what the stream still buffers is written first.
                     m_fileStream.Flush()
+                    ' A stream that ends short of its announced length lost its connection as well.
+                    If Not m_stopped AndAlso m_httpResponse.ContentLength > 0 AndAlso m_downloadedBytes < m_totalBytes Then
+                        Log("Connection lost at " & m_downloadedBytes.ToString() & " bytes", enumLogType.LOG_ERROR)
+                        Continue For
+                    End If
 
                     ' After a completed read the attempt loop ends whether conversion succeeds or
                     ' fails. Conversion errors are never retried.
@@ -646,9 +652,9 @@ Public Class Downloader
             ' Also after a pause, which aborts the thread anywhere in an attempt.
             If m_fileStream IsNot Nothing Then m_fileStream.Close()
         End Try
-        ' Every attempt failed before the download began (no media info, no response, a bad URL).
-        If Not m_stopped AndAlso m_eventArgs.State = enumDownloadState.STATE_CONNECTION Then
-            m_eventArgs.ErrorMessage = "No attempt reached the media"
+        ' Every attempt failed (no media info, no response, a bad URL, a connection lost midway).
+        If Not m_stopped AndAlso (m_eventArgs.State = enumDownloadState.STATE_CONNECTION OrElse m_eventArgs.State = enumDownloadState.STATE_DOWNLOADING) Then
+            m_eventArgs.ErrorMessage = "No attempt got the whole media"
             ChangeState(enumDownloadState.STATE_ERROR)
         End If
     End Sub

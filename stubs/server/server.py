@@ -12,6 +12,7 @@ CONNECT gets 405. Anything no service claims gets 404. run.sh starts it and prin
 Adding a service = dropping a file services/<name>.py (loaded at start, in name order) that holds
     ROUTES = [(host, path_prefix, handler), ...]     # host None: any host
     def handler(req): return status, content_type, body[, headers]
+A Content-Length in headers replaces the body's own length.
 req has method, host (without port), path, query (dict, first values), headers, body (bytes) and
 base ("http://" + the host:port the client addressed, for links back to the same service).
 body is bytes, str (sent as UTF-8) or a file path (os.PathLike, e.g. pathlib.Path(catalogue.audio_file(t))).
@@ -75,8 +76,9 @@ class Handler(BaseHTTPRequestHandler):
         size = os.path.getsize(body) if isinstance(body, os.PathLike) else len(body or b"")
         self.send_response(status)
         self.send_header("Content-Type", content_type)
-        self.send_header("Content-Length", str(size))
-        for key, value in (headers or {}).items():
+        headers = dict(headers or {})
+        self.send_header("Content-Length", headers.pop("Content-Length", str(size)))
+        for key, value in headers.items():
             self.send_header(key, value)
         self.end_headers()
         if self.command == "HEAD" or not body:

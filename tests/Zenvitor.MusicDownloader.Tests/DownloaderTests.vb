@@ -2,7 +2,7 @@ Imports Zenvitor.MusicDownloader
 
 ''' <summary>
 ''' The jobs of part 006: a page of the stand-in video site (stubs/server/services/video.py) downloaded
-''' through the video helper and converted to MP3, the failed state of an address that gives nothing,
+''' through the video helper and converted to MP3, fetched again when the connection drops midway, the failed state of an address that gives nothing,
 ''' the saved download queue and the list of supported sites.
 ''' </summary>
 <Collection("stub server")>
@@ -61,6 +61,18 @@ Public Class DownloaderTests
         Dim d As New Downloader(Site & "t02", Path.Combine(m_folder, "warned.mp3"))
 
         Assert.Equal(enumDownloadState.STATE_COMPLETED, Run(d))
+    End Sub
+
+    <Fact>
+    Public Sub AConnectionLostMidwayIsFetchedAgainAndConvertedWhole()
+        ' The stand-in site drops the first connection after half of the media (cut=1).
+        Dim file = Path.Combine(m_folder, "cut.mp3")
+        Dim d As New Downloader(Site & "t03&cut=1", file)
+
+        Assert.Equal(enumDownloadState.STATE_COMPLETED, Run(d))
+
+        Assert.True(d.Logs.Contains("RETRY 1"), d.Logs)
+        Assert.Equal(163, Zenvitor.AudioConverter.MediaInfo.GetInfo(file).Duration)
     End Sub
 
     <Fact>
