@@ -282,11 +282,11 @@ Public Class CDRipper
                     .EncodeFormats.OGG.EncodeMode = enumOggEncodeModes.VBR
                     Select Case OutputQuality
                         Case 2 'High
-                            .EncodeFormats.OGG.Quality = 4
+                            .EncodeFormats.OGG.Quality = 10
                         Case 1 'Std
                             .EncodeFormats.OGG.Quality = 7
                         Case 0 'Low
-                            .EncodeFormats.OGG.Quality = 10
+                            .EncodeFormats.OGG.Quality = 4
                     End Select
                 Case "wma"
                     .EncodeFormats.ForCdRipping = enumEncodingFormats.WMA
@@ -295,11 +295,11 @@ Public Class CDRipper
                     .EncodeFormats.AAC.EncodeMode = enumAacEncodeModes.VBR
                     Select Case OutputQuality
                         Case 2 'High
-                            .EncodeFormats.AAC.Quality = 100
+                            .EncodeFormats.AAC.Quality = 300
                         Case 1 'Std
                             .EncodeFormats.AAC.Quality = 200
                         Case 0 'Low
-                            .EncodeFormats.AAC.Quality = 300
+                            .EncodeFormats.AAC.Quality = 100
                     End Select
                 Case "wav"
                     .EncodeFormats.ForCdRipping = enumEncodingFormats.PCM

@@ -36,9 +36,9 @@ Public Class CDRipperTests
         End Using
     End Function
 
-    Private Sub Rip(dev As DeviceInfo, tracks As TrackInfo(), quality As String, folder As String)
+    Private Sub Rip(dev As DeviceInfo, tracks As TrackInfo(), quality As String, folder As String, Optional format As String = "MP3")
         m_ripped.Reset()
-        m_drive.Ui(Sub() CDRipper.StartRip(dev, tracks, "MP3", quality, folder, enumRipType.SeparateFile, 0))
+        m_drive.Ui(Sub() CDRipper.StartRip(dev, tracks, format, quality, folder, enumRipType.SeparateFile, 0))
     End Sub
 
     <Fact>
@@ -100,14 +100,16 @@ Public Class CDRipperTests
         Dim dev = Device()
         Dim first = m_drive.Ui(Function() CDRipper.GetTracks(dev)).Take(1).ToArray()
 
-        Rip(dev, first, "High", Path.Combine(m_out, "high"))
-        Assert.True(m_ripped.Wait(120000))
-        Rip(dev, first, "Low", Path.Combine(m_out, "low"))
-        Assert.True(m_ripped.Wait(120000))
+        For Each kind In {"MP3", "OGG", "AAC"}
+            Rip(dev, first, "High", Path.Combine(m_out, kind, "high"), kind)
+            Assert.True(m_ripped.Wait(120000))
+            Rip(dev, first, "Low", Path.Combine(m_out, kind, "low"), kind)
+            Assert.True(m_ripped.Wait(120000))
 
-        Dim high = New FileInfo(Directory.GetFiles(Path.Combine(m_out, "high")).Single()).Length
-        Dim low = New FileInfo(Directory.GetFiles(Path.Combine(m_out, "low")).Single()).Length
-        Assert.True(high > low, String.Format("high {0} bytes, low {1} bytes", high, low))
+            Dim high = New FileInfo(Directory.GetFiles(Path.Combine(m_out, kind, "high")).Single()).Length
+            Dim low = New FileInfo(Directory.GetFiles(Path.Combine(m_out, kind, "low")).Single()).Length
+            Assert.True(high > low, String.Format("{0}: high {1} bytes, low {2} bytes", kind, high, low))
+        Next
     End Sub
 
     <Fact>
