@@ -218,8 +218,8 @@ namespace AudioRecorder
 
                         if (_selectedAudioFile == null)
                         {
-                            // An unknown file name leaves _queryCompleted false, so polling does
-                            // not resume for this session.
+                            // An unknown file name ends this request, so polling goes on.
+                            _queryCompleted = true;
                             return;
                         }
 
