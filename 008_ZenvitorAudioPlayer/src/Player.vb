@@ -193,6 +193,7 @@ Public Class Player
         If urls IsNot Nothing AndAlso urls.Count > 0 Then
             m_urls = New List(Of String)
             m_urls.AddRange(urls)
+            m_currentPlayIndex = 0
             PlayWithWMP(m_urls(0))
         End If
     End Sub
@@ -262,6 +263,8 @@ Public Class Player
         Try
             ' ZPlay is only used for paths that exist on disk.
             If IO.File.Exists(file) Then
+                ' A play of Windows Media Player still running ends before zPlay takes over.
+                If m_playerType = enumPlayerType.PLAYER_WMP Then m_playerWMP.Ctlcontrols.stop()
                 m_playingUrl = file
                 m_playerType = enumPlayerType.PLAYER_ZPLAY
                 m_playerZPlay.OpenFile(file, libZPlay.TStreamFormat.sfAutodetect)
@@ -284,7 +287,9 @@ Public Class Player
             Else
                 m_lastErrorCode = enumPlayerErrorCode.ERR_FILE_DOES_NOT_EXIST
                 m_lastErrorDesc = "File doesn't exist"
-                UpdatePlayState(enumPlayerState.STATE_ERROR)
+                If fireErrorEvent Then
+                    UpdatePlayState(enumPlayerState.STATE_ERROR)
+                End If
             End If
         Catch ex As Exception
             m_lastErrorCode = enumPlayerErrorCode.ERR_EXCEPTION
@@ -302,6 +307,8 @@ Public Class Player
             m_playSuccess = False
             m_stoppedByUser = False
             m_playerState = enumPlayerState.STATE_CONNECTION
+            ' A zPlay play still running ends before Windows Media Player takes over.
+            If m_playerType = enumPlayerType.PLAYER_ZPLAY Then m_playerZPlay?.StopPlayback()
             m_playerType = enumPlayerType.PLAYER_WMP
             m_playerWMP.URL = url
             m_timer.Start()
@@ -360,6 +367,9 @@ Public Class Player
 
 
     Public Shared Sub [Stop]()
+        ' Set before the engine calls, so a stop that WMP reports during them does not trigger a
+        ' fallback either.
+        m_stoppedByUser = True
         Try
             m_playingUrl = String.Empty
             ' Engine calls are skipped when already stopped, but m_stoppedByUser is still set, so
@@ -381,14 +391,13 @@ Public Class Player
         Catch
 
         End Try
-        m_stoppedByUser = True
     End Sub
 
 
     Public Shared Sub Seek(toSecond As Integer)
         Try
-            ' Seek is ignored unless playback is paused or playing. Afterwards the state is
-            ' reported as PLAYING.
+            ' Seek is ignored unless playback is paused or playing. A paused play stays paused at
+            ' the new position.
             If m_playerState = enumPlayerState.STATE_PAUSED OrElse m_playerState = enumPlayerState.STATE_PLAYING Then
                 Select Case m_playerType
                     Case enumPlayerType.PLAYER_ZPLAY
@@ -401,7 +410,9 @@ Public Class Player
                         m_playerWMP.Ctlcontrols.currentPosition = toSecond
                 End Select
 
-                UpdatePlayState(enumPlayerState.STATE_PLAYING)
+                If m_playerState = enumPlayerState.STATE_PLAYING Then
+                    UpdatePlayState(enumPlayerState.STATE_PLAYING)
+                End If
             End If
         Catch ex As Exception
             m_lastErrorCode = enumPlayerErrorCode.ERR_EXCEPTION

@@ -2,8 +2,9 @@
  * Playback through the player bar (PlayerControl), PlayerProcessor and part 008's Player
  * over the device stand-ins (a clock over the length ffprobe reads): a browsed file plays with its
  * time moving, pauses, resumes and stops; a track ends by itself; a missing file gives the player's
- * error; volume and the play-mode popup; then 008's rules (supported formats, the error branch, a
- * replay while Windows Media Player still reports the earlier stop).
+ * error; a seek, also while paused; volume and the play-mode popup; then 008's rules (supported
+ * formats, the error branch, a file URI, the fallback through a list of addresses, a replay while
+ * Windows Media Player still reports the earlier stop).
  */
 using System;
 using System.IO;
@@ -152,14 +153,27 @@ namespace Zenvitor.AudioRecorder.Tests
         }
 
         [Fact]
-        public void PositionBarSeeksWhereItIsClicked()
+        public void PositionBarSeeksWhereItIsClickedAndAPausedPlayStaysPaused()
         {
-            Ui.Run(() => PlayerProcessor.Play(new Track(Tone("seek.mp3", 40))));
-            Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
-            var barPosition = Ui.Field<CustomProgressBar>(bar, "barPosition");
-            Ui.Run(() => typeof(Control).GetMethod("OnMouseClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
-                .Invoke(barPosition, new object[] { new MouseEventArgs(MouseButtons.Left, 1, barPosition.Width / 2, 1, 0) }));
-            Ui.WaitFor(() => Text("lblTime").StartsWith("00:2") ? "seeked" : null);
+            // The mp3 goes to the zPlay engine, the wav to Windows Media Player.
+            foreach (string file in new[] { Tone("seek.mp3", 40), Tone("seek.wav", 40) })
+            {
+                Ui.Run(() => PlayerProcessor.Play(new Track(file)));
+                Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
+                var barPosition = Ui.Field<CustomProgressBar>(bar, "barPosition");
+                Action<int> clickAt = x => Ui.Run(() => typeof(Control).GetMethod("OnMouseClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(barPosition, new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, 1, 0) }));
+                clickAt(barPosition.Width / 2);
+                Ui.WaitFor(() => Text("lblTime").StartsWith("00:2") ? "seeked" : null);
+
+                Ui.Run(() => Ui.Click(Button("btnPlay")));
+                Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PAUSED ? "paused" : null);
+                clickAt(barPosition.Width / 4);
+                Thread.Sleep(500);
+                Assert.Equal(enumPlayerState.STATE_PAUSED, Player.Status);
+                Ui.Run(() => Ui.Click(Button("btnPlay")));
+                Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING && Text("lblTime").StartsWith("00:1") ? "resumed there" : null);
+            }
         }
 
         [Fact]
@@ -205,6 +219,35 @@ namespace Zenvitor.AudioRecorder.Tests
             {
                 Player.onPlayStateChanged -= handler;
             }
+        }
+
+        [Fact]
+        public void AFileUriPlaysWithoutAnError()
+        {
+            var states = new System.Collections.Generic.List<enumPlayerState>();
+            Player.onPlayStateChangedEventHandler handler = (state, errCode, errDesc) => states.Add(state);
+            Player.onPlayStateChanged += handler;
+            try
+            {
+                Assert.True(Ui.Run(() => Player.Play(new Uri(Tone("uri.mp3", 20)).AbsoluteUri)));
+                Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
+                Assert.DoesNotContain(enumPlayerState.STATE_ERROR, states);
+            }
+            finally
+            {
+                Player.onPlayStateChanged -= handler;
+            }
+        }
+
+        [Fact]
+        public void EachListOfAddressesFallsBackFromItsOwnFirst()
+        {
+            string gone = Path.Combine(Ui.Root, "gone.wav"), tone = Tone("fallback.wav", 20);
+            Ui.Run(() => Player.PlayUrls(new[] { gone, gone, tone }));
+            Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
+
+            Ui.Run(() => Player.PlayUrls(new[] { gone, tone }));
+            Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING && Player.PlayingUrl == tone ? "played the second" : null);
         }
 
         [Fact]
