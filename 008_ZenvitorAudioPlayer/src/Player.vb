@@ -264,7 +264,7 @@ Public Class Player
             ' ZPlay is only used for paths that exist on disk.
             If IO.File.Exists(file) Then
                 ' A play of Windows Media Player still running ends before zPlay takes over.
-                If m_playerType = enumPlayerType.PLAYER_WMP Then m_playerWMP.Ctlcontrols.stop()
+                If m_playerType = enumPlayerType.PLAYER_WMP Then m_playerWMP?.Ctlcontrols.stop()
                 m_playingUrl = file
                 m_playerType = enumPlayerType.PLAYER_ZPLAY
                 m_playerZPlay.OpenFile(file, libZPlay.TStreamFormat.sfAutodetect)
@@ -367,8 +367,7 @@ Public Class Player
 
 
     Public Shared Sub [Stop]()
-        ' Set before the engine calls, so a stop that WMP reports during them does not trigger a
-        ' fallback either.
+        ' Set first, so a stop that WMP reports during the engine calls starts no fallback either.
         m_stoppedByUser = True
         Try
             m_playingUrl = String.Empty
