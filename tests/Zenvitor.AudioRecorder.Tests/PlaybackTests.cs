@@ -155,14 +155,14 @@ namespace Zenvitor.AudioRecorder.Tests
         [Fact]
         public void PositionBarSeeksWhereItIsClickedAndAPausedPlayStaysPaused()
         {
+            var barPosition = Ui.Field<CustomProgressBar>(bar, "barPosition");
+            Action<int> clickAt = x => Ui.Run(() => typeof(Control).GetMethod("OnMouseClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .Invoke(barPosition, new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, 1, 0) }));
             // The mp3 goes to the zPlay engine, the wav to Windows Media Player.
             foreach (string file in new[] { Tone("seek.mp3", 40), Tone("seek.wav", 40) })
             {
                 Ui.Run(() => PlayerProcessor.Play(new Track(file)));
                 Ui.WaitFor(() => Player.Status == enumPlayerState.STATE_PLAYING ? "playing" : null);
-                var barPosition = Ui.Field<CustomProgressBar>(bar, "barPosition");
-                Action<int> clickAt = x => Ui.Run(() => typeof(Control).GetMethod("OnMouseClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
-                    .Invoke(barPosition, new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, 1, 0) }));
                 clickAt(barPosition.Width / 2);
                 Ui.WaitFor(() => Text("lblTime").StartsWith("00:2") ? "seeked" : null);
 

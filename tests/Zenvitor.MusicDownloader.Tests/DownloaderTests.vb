@@ -2,8 +2,8 @@ Imports Zenvitor.MusicDownloader
 
 ''' <summary>
 ''' The jobs of part 006: a page of the stand-in video site (stubs/server/services/video.py) downloaded
-''' through the video helper and converted to MP3, fetched again when the connection drops midway, the failed state of an address that gives nothing,
-''' the saved download queue and the list of supported sites.
+''' through the video helper and converted to MP3, fetched again when the connection drops midway, the
+''' failed state of an address that gives nothing, the saved download queue and the list of supported sites.
 ''' </summary>
 <Collection("stub server")>
 Public Class DownloaderTests
